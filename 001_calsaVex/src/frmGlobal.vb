@@ -1,0 +1,211 @@
+Imports System.IO
+
+Module frmGlobal
+    'form global variables
+    Public overrideDisposeFlag As Boolean 'flag used to override the showing of a form that is terminating
+    Public myPlot() As frmPlot 'array to hold the forms
+    Public windowWithFocus As Integer
+
+    'constants for windowType (formStatus in calsaVex.cfg file)
+    Public Const CFG_FILE_NAME = "calsaVex.cfg"
+    Public Const CFG_FILE_VERSION = 2
+
+    'put software version information here
+    Public Const SOFTWARE_VERSION_MAJOR = 1
+    Public Const SOFTWARE_VERSION_MINOR = 8
+    Public Const SOFTWARE_VERSION_BUILD = 0
+
+    'constants for windowType Low index = window number - 1
+    Public Const NUMBER_OF_WINDOWS = 27
+    Public Const frmMainWindowNumber As Integer = 0
+    Public Const frmGridWindowNumber As Integer = 1
+    Public Const frmColorsWindowNumber As Integer = 2
+    Public Const frmPageSetupWindowNumber As Integer = 3
+    Public Const frmNotUsedStart As Integer = 4
+    Public Const frmNotUsedEnd As Integer = 9
+    Public Const frmFigureWindowNumberStart As Integer = 10
+
+    'constants for limiting the number of plots
+    Public Const MAX_FIGURES As Integer = 16
+    Public Const MAX_FIGURES_STRING As String = "Too many figures! Please close one."
+    Public Const MAX_LINES As Integer = 7
+
+    'important constants for DateGridView
+    Public FILE_NAME_COLUMN = 0
+    Public NAME_COLUMN = 1
+    Public POINTS_COLUMN = 2
+    Public RAW_INDEX_COLUMN = 3
+    Public COLUMN_INDEX_COLUMN = 4
+    Public MIN_DATA_COLUMN = 5
+    Public MAX_DATA_COLUMN = 6
+    Public MIN_TIME_COLUMN = 7
+    Public MAX_TIME_COLUMN = 8
+
+    'plotting type constants
+    Public Const PLOT_TYPE_SINGLE As Integer = 0
+    Public Const PLOT_TYPE_MULTI As Integer = 1
+    Public Const PLOT_TYPE_CROSS As Integer = 2
+    Public Const PLOT_TYPE_OVERLAY As Integer = 3
+
+    'color constants
+    Public Const CURSOR_A_COLOR_INDEX As Integer = 0
+    Public Const CURSOR_B_COLOR_INDEX As Integer = 1
+    Public Const PLOT_BACKGROUND_COLOR_INDEX As Integer = 2
+    Public Const PLOT_AXIS_COLOR_INDEX As Integer = 3
+    Public Const PLOT_LINE_1_COLOR_INDEX As Integer = 4
+    Public Const PLOT_LINE_2_COLOR_INDEX As Integer = 5
+    Public Const PLOT_LINE_3_COLOR_INDEX As Integer = 6
+    Public Const PLOT_LINE_4_COLOR_INDEX As Integer = 7
+    Public Const PLOT_LINE_5_COLOR_INDEX As Integer = 8
+    Public Const PLOT_LINE_6_COLOR_INDEX As Integer = 9
+    Public Const PLOT_LINE_7_COLOR_INDEX As Integer = 10
+    Public Const PLOT_LINE_8_COLOR_INDEX As Integer = 11
+    Public Const PLOT_POSITION_BACKGROUND_A As Integer = 12
+    Public Const PLOT_POSITION_BACKGROUND_B As Integer = 13
+    Public Const PRINTER_COLOR_OFFSET_INDEX As Integer = 14
+
+    'font sizes
+    Public fontSize8 = 8.0F
+    Public fontSize9 = 9.0F
+    Public fontSize10 = 10.0F
+    Public fontSize12 = 12.0F
+
+    'important variables
+    Public currentFileIndex As Integer
+    ''' <summary>
+    ''' Upper bound 27 gives 28 entries, 0 to 27. SetSystemColors fills every one of them, so
+    ''' resizing this array needs matching defaults there.
+    ''' </summary>
+    Public myColors(27) As Color
+    Public startUpDirectory As String
+    Public iniDirectory As String
+    ''' <summary>
+    ''' Upper bound 27 gives 28 entries, but SetWindowPositions only fills 0 to NUMBER_OF_WINDOWS -
+    ''' 1 (26), so entry 27 keeps its default values.
+    ''' </summary>
+    Public saveWindow(27) As windowType 'array to save window information
+    Public myPrinter As printerType
+    Public rawData() As rawDataType
+
+    Public msgBoxTitle As String
+    ''' <summary>
+    ''' Sets the settings folder first, then overwrites windows, colours and printer with defaults.
+    ''' Calling it after settings are read would discard them.
+    ''' </summary>
+    Public Sub InitData()
+
+        'set beginning data variables
+        msgBoxTitle = "calsaVex"
+
+        'define the directory used to save and retrieve system information
+        startUpDirectory = My.Application.Info.DirectoryPath
+        ' GetFolderPath returns an empty string when the folder cannot be found, and the Else
+        ' branch then uses the program's own folder instead.
+        iniDirectory = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+        If iniDirectory <> "" Then
+            'add directory name
+            iniDirectory = iniDirectory & "\Sample Instruments\"
+            'test if directory exists
+            If My.Computer.FileSystem.DirectoryExists(iniDirectory) Then
+                'exists
+            Else
+                'does not exist
+                Directory.CreateDirectory(iniDirectory)
+            End If
+        Else
+            iniDirectory = startUpDirectory
+        End If
+
+        'put default windows and colors into the system
+        Call SetWindowPositions()
+        Call SetSystemColors()
+
+        'set default printer settings into the system
+        Call SetSystemPrinter()
+
+    End Sub
+    Public Sub SetWindowPositions()
+        Dim k, i As Integer
+        'set default positions into the save window variables
+        'Main System Window
+        saveWindow(0).top = 100
+        saveWindow(0).left = 100
+        saveWindow(0).width = 800
+        saveWindow(0).height = 600
+        'Grid Window
+        saveWindow(1).top = 10
+        saveWindow(1).left = 10
+        saveWindow(1).width = 750
+        saveWindow(1).height = 300
+        'Colors Window
+        saveWindow(2).top = 10
+        saveWindow(2).left = 10
+        saveWindow(2).width = 300
+        saveWindow(2).height = 100
+        'PageSetupWindow
+        saveWindow(3).top = 10
+        saveWindow(3).left = 10
+        saveWindow(3).width = 300
+        saveWindow(3).height = 100
+        'Not Used
+        For k = frmNotUsedStart To frmNotUsedEnd Step 1
+            saveWindow(k).top = 10
+            saveWindow(k).left = 10
+            saveWindow(k).width = 300
+            saveWindow(k).height = 100
+            saveWindow(k).windowState = FormWindowState.Normal
+        Next k
+        'Plot Windows
+        For i = frmFigureWindowNumberStart To (NUMBER_OF_WINDOWS - 1)
+            saveWindow(i).top = 10 + 20 * i
+            saveWindow(i).left = 10 + 20 * i
+            saveWindow(i).width = 800
+            saveWindow(i).height = 500
+            saveWindow(i).windowState = FormWindowState.Normal
+        Next i
+
+    End Sub
+    Public Sub SetSystemPrinter()
+
+        'put default printer variables into the printer object
+        myPrinter.marginTop = 1.0
+        myPrinter.marginLeft = 1.0
+        myPrinter.marginBottom = 1.0
+        myPrinter.marginRight = 1.0
+        myPrinter.landscapeFlag = False
+        myPrinter.aspectFlag = True
+
+    End Sub
+    Public Sub SetSystemColors()
+
+        myColors(CURSOR_A_COLOR_INDEX) = Color.Red 'cursor A color
+        myColors(CURSOR_B_COLOR_INDEX) = Color.Lime 'cursor B color
+        myColors(PLOT_BACKGROUND_COLOR_INDEX) = Color.Black 'background
+        myColors(PLOT_AXIS_COLOR_INDEX) = Color.White 'axis color
+        myColors(PLOT_LINE_1_COLOR_INDEX) = Color.Yellow 'line1 color
+        myColors(PLOT_LINE_2_COLOR_INDEX) = Color.Magenta 'line2 color
+        myColors(PLOT_LINE_3_COLOR_INDEX) = Color.Cyan 'line3 color
+        myColors(PLOT_LINE_4_COLOR_INDEX) = Color.Orange 'line4 color
+        myColors(PLOT_LINE_5_COLOR_INDEX) = Color.Blue 'line5 color
+        myColors(PLOT_LINE_6_COLOR_INDEX) = Color.Lime 'line6 color
+        myColors(PLOT_LINE_7_COLOR_INDEX) = Color.Red 'line7 color
+        myColors(PLOT_LINE_8_COLOR_INDEX) = Color.White 'line8 color
+        myColors(PLOT_POSITION_BACKGROUND_A) = Color.Green 'position background color
+        myColors(PLOT_POSITION_BACKGROUND_B) = Color.Black 'position background color
+        myColors(PRINTER_COLOR_OFFSET_INDEX) = Color.Red 'offset color
+        ' Entries from 15 up have no named index constant.
+        myColors(15) = Color.Blue
+        myColors(16) = Color.White 'Drawing Area Background Color
+        myColors(17) = Color.Black 'Drawing Area Foreground Color
+        myColors(18) = Color.Green
+        myColors(19) = Color.Magenta
+        myColors(20) = Color.Cyan
+        myColors(21) = Color.Orange
+        myColors(22) = Color.Blue
+        myColors(23) = Color.Yellow
+        myColors(24) = Color.Red
+        myColors(25) = Color.White
+        myColors(26) = Color.Green
+        myColors(27) = Color.White
+    End Sub
+End Module

@@ -1,0 +1,433 @@
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Public myHelp As MyHelpProvider
+
+    ''' <summary>
+    ''' Each menuUserN shows the label built from engineData.user(N) by setupMenus, and its click
+    ''' handler passes the same N to openUser.
+    ''' </summary>
+    Friend WithEvents menuUser0 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuUser7 As System.Windows.Forms.ToolStripMenuItem
+
+#Region "menu Handlers"
+
+    Private Sub openExtra()
+        ' SetupWindow runs before the form is made visible, and BringToFront lifts it even when it
+        ' was already open behind other windows.
+        frmExtra.SetupWindow()
+        frmExtra.Visible = True
+        frmExtra.BringToFront()
+    End Sub
+
+#Region "menuSpecial Handlers"
+    Private Sub menuExtra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openExtra()
+    End Sub
+
+    Private Sub menuFuelAngle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenFuelAngle()
+    End Sub
+
+    Private Sub menuWireDiagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenBrowserWireDiagram()
+    End Sub
+
+#End Region
+
+#Region "menuView Handlers"
+    Private Sub menuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        frmTest.MdiParent = Me
+        frmTest.Show()
+    End Sub
+
+    Private Sub menuTractionControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenTractionControl()
+    End Sub
+
+
+    Private Sub ResetEepromMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' ShowDialog blocks until the reset window closes; disposing it afterwards means the next
+        ' use of frmReset gets a new form.
+        frmReset.ShowDialog(Me)
+        frmReset.Dispose()
+    End Sub
+
+    Private Sub menuSecondaryTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenSecondaryTables()
+    End Sub
+
+#End Region
+
+    Private Sub menuCopyToClipboard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim winImage As Bitmap
+        Dim g As Graphics
+        Dim myRectangle As Rectangle
+
+        ' Pending messages are processed first so the menu that raised this click is painted away
+        ' before the screen is captured.
+        Application.DoEvents()
+        myRectangle.Width = Me.Width
+        myRectangle.Height = Me.Height
+        myRectangle.X = Me.Top
+        myRectangle.Y = Me.Left
+
+        ' Width and Height are the outer size of the window, so the bitmap also covers the border
+        ' and title bar.
+        winImage = New Bitmap(myRectangle.Width, myRectangle.Height, Imaging.PixelFormat.Format32bppArgb)
+        g = Graphics.FromImage(winImage)
+
+        g.CopyFromScreen(myRectangle.Top, myRectangle.Left, 0, 0, myRectangle.Size, CopyPixelOperation.SourceCopy)
+
+        My.Computer.Clipboard.SetImage(winImage)
+
+        ' The message box opens only after the capture, so it never appears in the copied image.
+        myMsgBox("Display copied to the clipboard.", myMsgBoxType.Ok)
+
+    End Sub
+
+    ''' <summary>
+    ''' Opens the help file at the given topic id, or names the missing file. In super user mode the
+    ''' topic id replaces the main window caption in both cases.
+    ''' </summary>
+    Public Sub displayHelp(ByVal topicIdString As String)
+        If helpFileExists = True Then
+            Help.ShowHelp(Me, myHelp.HelpNamespace, HelpNavigator.TopicId, topicIdString)
+        Else
+            Dim s As String
+            s = "Help File Not Found!" & vbCrLf + myHelp.HelpNamespace
+            myMsgBox(s, myMsgBoxType.Critical)
+        End If
+        If superUserFlag = True Then
+            Me.Text = "HelpID = " & topicIdString
+        End If
+    End Sub
+
+    Private Sub menuSystemInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        frmSystem.MdiParent = Me
+        frmSystem.Show()
+    End Sub
+
+#Region "main Screen Events"
+    Private Sub menu2DGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Open2dGraph()
+    End Sub
+
+    Private Sub menu3dGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Open3dGraph()
+    End Sub
+
+    Private Sub menuEthernetSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenEthernetSetup()
+    End Sub
+
+    Private Sub menuMapCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openCompMap()
+    End Sub
+
+    Private Sub menuUser0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(0)
+    End Sub
+
+    Private Sub menuUser1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(1)
+    End Sub
+
+    Private Sub menuUser2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(2)
+    End Sub
+
+    Private Sub menuUser3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(3)
+    End Sub
+
+    Private Sub menuUser4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(4)
+    End Sub
+
+    Private Sub menuUser5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(5)
+    End Sub
+
+    Private Sub menuUser6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(6)
+    End Sub
+
+    Private Sub menuUser7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        openUser(7)
+    End Sub
+
+
+    Private Sub menuUserCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenAnalog1()
+    End Sub
+
+    Private Sub menuSetupLight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenLight()
+    End Sub
+
+    Private Sub menuCylinderCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        OpenCylinderFuel()
+    End Sub
+
+#End Region
+
+
+    ''' <summary>
+    ''' Call again after engineData.user changes so the user menu labels follow the settings; it
+    ''' ends by refreshing the PWM menu.
+    ''' </summary>
+    Public Sub setupMenus()
+        menuUser0.Text = getUserText(0)
+        menuUser1.Text = getUserText(1)
+        menuUser2.Text = getUserText(2)
+        menuUser3.Text = getUserText(3)
+        menuUser4.Text = getUserText(4)
+        menuUser5.Text = getUserText(5)
+        menuUser6.Text = getUserText(6)
+        menuUser7.Text = getUserText(7)
+        updatePwmMenu()
+
+    End Sub
+
+    ''' <summary>
+    ''' Builds one user menu label. For example, index 2 with the fuel type gives "Fuel Compensation
+    ''' - U3: " followed by the channel name. Any defined type other than USER_TYPE_MODIFY_FUEL is
+    ''' labelled as ignition.
+    ''' </summary>
+    Private Function getUserText(ByVal index As Byte) As String
+        If engineData.user(index).channel = USER_CHANNEL_NONE Then
+            getUserText = "Not Defined - U" & (index + 1) & ": "
+        Else
+            If engineData.user(index).type = USER_TYPE_MODIFY_FUEL Then
+                getUserText = "Fuel Compensation - U" & (index + 1) & ": "
+            Else
+                getUserText = "Ignition Compensation - U" & (index + 1) & ": "
+            End If
+            ' The channel is used as an index into userInputChannelArray, so every value other
+            ' than USER_CHANNEL_NONE must lie within that array.
+            getUserText = getUserText & userInputChannelArray(engineData.user(index).channel)
+        End If
+    End Function
+
+
+#Region "main form - Window Menu"
+
+    ''' <summary>
+    ''' Hides the focused window rather than closing it, so the form and its contents remain. The
+    ''' case ids are also the saveWindow indexes, so a new window needs a case here as well as its
+    ''' own saveWindow slot.
+    ''' </summary>
+    Public Sub closeCurrentWindow()
+        Dim index As Integer
+        Dim flag As Boolean = True
+
+        index = windowWithFocus
+
+        Select Case index
+            Case 1
+                frmFuelGrid.Visible = False
+            Case 2
+                frmIgnitionGrid.Visible = False
+            Case 3
+                frmData.Visible = False
+            Case 26
+                frmRealTimePlot.Visible = False
+            Case 4
+                frmSetup.Visible = False
+
+            Case 9
+                frmComp.Visible = False
+            Case 10
+                frmAccel.Visible = False
+
+            Case 8
+                frmTriggerDiagnostics.Visible = False
+            Case 11
+                frmCylinder.Visible = False
+            Case 68
+                frmCylinderFuel.Visible = False
+            Case 52
+                frmAnalog1.Visible = False
+            Case 15
+                frmTables.Visible = False
+            Case 13
+                frmDigitalInput.Visible = False
+            Case 14
+                frmDigitalOutput.Visible = False
+            Case 7
+                frmOutputDiagnostics.Visible = False
+            Case 69
+                frmDigitalNames.Visible = False
+
+            Case 5
+                frm3DFuelPlot.Visible = False
+            Case 6
+                frm3DIgnitionPlot.Visible = False
+            Case 29
+                frm3DLambdaCorrection.Visible = False
+            Case 28
+                frm3DLambdaDesired.Visible = False
+
+            Case 16
+                frmFuelFactors.Visible = False
+            Case 17
+                frmIgnitionFactors.Visible = False
+
+            Case 18
+                frmStatus.Visible = False
+            Case 21
+                frmDataAcquisition.Visible = False
+            Case 22
+                frmInputDiagnostics.Visible = False
+            Case 23
+                frmIac.Visible = False
+            Case 24
+                frmYfz.Visible = False
+            Case 25
+                frmLambda.Visible = False
+            Case 19
+                frmDesiredLambdaGrid.Visible = False
+            Case 27
+                frmLambdaArray.Visible = False
+
+            Case 32
+                frmSensor.Visible = False
+            Case 33
+                frmDataUser.Visible = False
+            Case 34
+                frmDataAcquisitionSetup.Visible = False
+            Case 35
+                frmPeakAndHold.Visible = False
+            Case 30
+                frmDataAcquisitionChannel.Visible = False
+            Case 20
+                frmSystemColors.Visible = False
+            Case 45
+                frmNotes.Visible = False
+
+            Case 50
+                frmFuelAngle.Visible = False
+            Case 53
+                frmTractionControl.Visible = False
+            Case 54
+                frmSecondaryTables.Visible = False
+            Case 55
+                frmExtra.Visible = False
+            Case 56
+                frm2dGraph.Visible = False
+            Case 57
+                frm3dGraph.Visible = False
+            Case 59
+                frmCompMap.Visible = False
+
+            Case 12
+                frmLight.Visible = False
+            Case 37
+                frmPwmArray(0).Visible = False
+            Case 38
+                frmPwmArray(1).Visible = False
+            Case 39
+                frmPwmArray(2).Visible = False
+            Case 40
+                frmPwmArray(3).Visible = False
+            Case 41
+                frmPwmArray(4).Visible = False
+            Case 42
+                frmPwmArray(5).Visible = False
+            Case 43
+                frmPwmArray(6).Visible = False
+            Case 44
+                frmPwmArray(7).Visible = False
+
+            Case 46
+                frmCompArray(0).Visible = False
+            Case 47
+                frmCompArray(1).Visible = False
+            Case 48
+                frmCompArray(2).Visible = False
+            Case 49
+                frmCompArray(3).Visible = False
+
+            Case 60
+                frmUserArray(0).Visible = False
+            Case 61
+                frmUserArray(1).Visible = False
+            Case 62
+                frmUserArray(2).Visible = False
+            Case 63
+                frmUserArray(3).Visible = False
+            Case 64
+                frmUserArray(4).Visible = False
+            Case 65
+                frmUserArray(5).Visible = False
+            Case 66
+                frmUserArray(6).Visible = False
+            Case 67
+                frmUserArray(7).Visible = False
+
+            ' Id 0 leaves flag False, so nothing is hidden and saveWindow(0) is not touched.
+            Case 0
+                flag = False
+
+            Case Else
+                ' An unlisted id is only logged; its saveWindow entry keeps its open state.
+                flag = False
+                Debug.Print("unknown Window   " & CStr(index))
+        End Select
+        ' saveWindow is marked closed only when a window was actually hidden above.
+        If flag = True Then
+            saveWindow(index).open = False
+            Debug.Print("currentwindow    " & CStr(index))
+        End If
+    End Sub
+
+    Private Sub menuCloseCurrentWindow_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        closeCurrentWindow()
+    End Sub
+
+
+#End Region
+
+    Private Sub menuDebug_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        frmDebug.MdiParent = Me
+        frmDebug.Show()
+        frmDebug.displayString("Debug Start", True)
+    End Sub
+
+
+#Region "help menu"
+
+    Private Sub menuHelpManualChm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Debug.Print("Help")
+        ' displayHelp takes the topic id as a string.
+        displayHelp(CStr(10001))
+    End Sub
+
+#End Region
+
+#End Region
+
+End Class
+
+''' <summary>
+''' Help provider that opens the stored help string as a topic in the help file through displayHelp,
+''' instead of showing it as popup text.
+''' </summary>
+Public Class MyHelpProvider
+    Inherits HelpProvider
+
+    Public Overrides Function GetHelpString(ByVal ctl As System.Windows.Forms.Control) As String
+        Dim helpString As String
+        helpString = MyBase.GetHelpString(ctl).ToString
+        frmMain.displayHelp(helpString)
+        ' Returning an empty string leaves the base provider nothing to display as a popup.
+        Return ""
+    End Function
+End Class
