@@ -3,11 +3,8 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.Net
 Imports System.Net.Sockets
-Module frmEthernet
+Partial Module frmEthernet
 	
-    Public sendingUdpClient As UdpClient
-    Public receivingUdpClient As UdpClient
-    Public myIpEndPoint As IPEndPoint
 
     ''' <summary>
     ''' Returns True only when the unit is online and a full-size reply was decoded and the displays

@@ -6,7 +6,6 @@ Partial Module frmGlobal
 
 #Region "global variable declarations"
 
-    Public Const HARDWARE_ID_OFFLINE As Integer = &HFF ' harware ID used when offline
 
 
 #End Region

@@ -6,7 +6,7 @@ Imports System.Net
 ''' qualification, so there is one copy of each value for the whole program and a change made by one
 ''' window is seen by every other.
 ''' </summary>
-Module frmGlobal
+Partial Module frmGlobal
 
     '============================================================
     'GLOBAL PROGRAM VERSION INFO
