@@ -359,6 +359,8 @@ Public Structure engineDataType
     Dim analogCutType() As Byte
     Dim analogCutChannel() As Byte
     Dim analogCutPoints(,) As Short
+    Dim analogInputType() As Byte
+    Dim analogInputArray(,) As Short
 
     Dim tcType As Byte
     Dim tcEnable As Byte

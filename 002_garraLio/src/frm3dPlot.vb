@@ -193,9 +193,9 @@ Public Class frm3dPlot
         Dim xTmp, yTmp, zTmp As Single
 
         Select Case dataTypeFlag
-            Case DataTypeGraphs
+            Case GRAPH_TYPE
                 Select Case windowWithFocus
-                    Case FormPwm1 To FormPwm8
+                    Case frmPwm0WindowNumber To frmPwm7WindowNumber
                         ' For PWM tables the plot x axis comes from yArray and the y axis from
                         ' xArray. zData keeps the table's own (i, j) order, so the first table
                         ' index runs along the green axis.
@@ -204,14 +204,14 @@ Public Class frm3dPlot
                         ReDim zData(UBound(engineData.pwm(0).array, 1), UBound(engineData.pwm(0).array, 2))
                         ' k is the table's offset from the first form of its kind. It picks pwm(k)
                         ' or comp(k) below.
-                        k = windowWithFocus - FormPwm1
-                    Case FormCoolantComp, FormCoolantCompIgn, FormAirComp, FormAirCompIgn
+                        k = windowWithFocus - frmPwm0WindowNumber
+                    Case frmCompA0WindowNumber, frmCompA1WindowNumber, frmCompA2WindowNumber, frmCompA3WindowNumber
                         ' Compensation tables are drawn transposed: their second dimension becomes
                         ' the x axis.
                         ReDim xData(UBound(engineData.comp(0).array, 2))
                         ReDim yData(UBound(engineData.comp(0).array, 1))
                         ReDim zData(UBound(engineData.comp(0).array, 2), UBound(engineData.comp(0).array, 1))
-                        k = windowWithFocus - FormCoolantComp
+                        k = windowWithFocus - frmCompA0WindowNumber
                 End Select
             Case Else
                 If engineData.smallTableFlag = 1 Then
@@ -241,7 +241,7 @@ Public Class frm3dPlot
         End Try
 
         Select Case dataTypeFlag
-            Case DataTypeFuel
+            Case FUEL_TYPE
                 For i = 0 To iMax
                     xData(i) = arrayData.rpmArray(i)
                 Next i
@@ -256,7 +256,7 @@ Public Class frm3dPlot
                     Next j
                 Next i
 
-            Case DataTypeIgnition
+            Case IGNITION_TYPE
                 For i = 0 To iMax
                     xData(i) = arrayData.rpmArray(i)
                 Next i
@@ -268,7 +268,7 @@ Public Class frm3dPlot
                         zData(i, j) = arrayData.ignition.raw(i, LOAD_INDEX_MAX - j)
                     Next j
                 Next i
-            Case DataTypeLambdaCorrection
+            Case LAMBDA_CORRECTION_TYPE
                 For i = 0 To iMax
                     xData(i) = arrayData.rpmArray(i)
                 Next i
@@ -280,7 +280,7 @@ Public Class frm3dPlot
                         zData(i, j) = arrayData.lambdaCorrectionArray(i, LOAD_INDEX_MAX - j)
                     Next j
                 Next i
-            Case DataTypeLambdaDesired
+            Case LAMBDA_DESIRED_TYPE
                 For i = 0 To iMax
                     xData(i) = arrayData.rpmArray(i)
                 Next i
@@ -293,9 +293,9 @@ Public Class frm3dPlot
                     Next j
                 Next i
 
-            Case DataTypeGraphs
+            Case GRAPH_TYPE
                 Select Case windowWithFocus
-                    Case FormPwm1 To FormPwm8
+                    Case frmPwm0WindowNumber To frmPwm7WindowNumber
                         For i = 0 To iMax
                             For j = 0 To jMax
                                 zData(i, j) = engineData.pwm(k).array(i, j)
@@ -307,7 +307,7 @@ Public Class frm3dPlot
                         For j = 0 To jMax
                             yData(j) = engineData.pwm(k).xArray(j)
                         Next j
-                    Case FormCoolantComp, FormCoolantCompIgn, FormAirComp, FormAirCompIgn
+                    Case frmCompA0WindowNumber, frmCompA1WindowNumber, frmCompA2WindowNumber, frmCompA3WindowNumber
                         For i = 0 To iMax
                             For j = 0 To jMax
                                 zData(i, j) = engineData.comp(k).array(j, i)
@@ -517,31 +517,31 @@ Public Class frm3dPlot
         Me.BackColor = Color.Black
 
         Select Case dataTypeFlag
-            Case DataTypeFuel
+            Case FUEL_TYPE
                 zoomAxisFuel = zoomAxis
                 zoomFrameFuel = zoomFrame
                 xRotationAngleFuel = xRotationAngle
                 yRotationAngleFuel = yRotationAngle
                 zRotationAngleFuel = zRotationAngle
-            Case DataTypeIgnition
+            Case IGNITION_TYPE
                 zoomAxisIgnition = zoomAxis
                 zoomFrameIgnition = zoomFrame
                 xRotationAngleIgnition = xRotationAngle
                 yRotationAngleIgnition = yRotationAngle
                 zRotationAngleIgnition = zRotationAngle
-            Case DataTypeLambdaCorrection
+            Case LAMBDA_CORRECTION_TYPE
                 zoomAxisLambdaCorrection = zoomAxis
                 zoomFrameLambdaCorrection = zoomFrame
                 xRotationAngleLambdaCorrection = xRotationAngle
                 yRotationAngleLambdaCorrection = yRotationAngle
                 zRotationAngleLambdaCorrection = zRotationAngle
-            Case DataTypeLambdaDesired
+            Case LAMBDA_DESIRED_TYPE
                 zoomAxisLambdaDesired = zoomAxis
                 zoomFrameLambdaDesired = zoomFrame
                 xRotationAngleLambdaDesired = xRotationAngle
                 yRotationAngleLambdaDesired = yRotationAngle
                 zRotationAngleLambdaDesired = zRotationAngle
-            Case DataTypeGraphs
+            Case GRAPH_TYPE
                 zoomAxisGraph = zoomAxis
                 zoomFrameGraph = zoomFrame
                 xRotationAngleGraph = xRotationAngle
@@ -645,31 +645,31 @@ Public Class frm3dPlot
         ' must already be set. A zoomFrame of 0 would give a zero-size window. The defaults
         ' survive only for an unknown type.
         Select Case dataTypeFlag
-            Case DataTypeFuel
+            Case FUEL_TYPE
                 zoomAxis = zoomAxisFuel
                 zoomFrame = zoomFrameFuel
                 xRotationAngle = xRotationAngleFuel
                 yRotationAngle = yRotationAngleFuel
                 zRotationAngle = zRotationAngleFuel
-            Case DataTypeIgnition
+            Case IGNITION_TYPE
                 zoomAxis = zoomAxisIgnition
                 zoomFrame = zoomFrameIgnition
                 xRotationAngle = xRotationAngleIgnition
                 yRotationAngle = yRotationAngleIgnition
                 zRotationAngle = zRotationAngleIgnition
-            Case DataTypeLambdaCorrection
+            Case LAMBDA_CORRECTION_TYPE
                 zoomAxis = zoomAxisLambdaCorrection
                 zoomFrame = zoomFrameLambdaCorrection
                 xRotationAngle = xRotationAngleLambdaCorrection
                 yRotationAngle = yRotationAngleLambdaCorrection
                 zRotationAngle = zRotationAngleLambdaCorrection
-            Case DataTypeLambdaDesired
+            Case LAMBDA_DESIRED_TYPE
                 zoomAxis = zoomAxisLambdaDesired
                 zoomFrame = zoomFrameLambdaDesired
                 xRotationAngle = xRotationAngleLambdaDesired
                 yRotationAngle = yRotationAngleLambdaDesired
                 zRotationAngle = zRotationAngleLambdaDesired
-            Case DataTypeGraphs
+            Case GRAPH_TYPE
                 zoomAxis = zoomAxisGraph
                 zoomFrame = zoomFrameGraph
                 xRotationAngle = xRotationAngleGraph
@@ -700,7 +700,7 @@ Public Class frm3dPlot
         Dim myPoints1(1) As Point
 
         Select Case dataTypeFlag
-            Case DataTypeFuel, DataTypeIgnition, DataTypeLambdaDesired, DataTypeLambdaCorrection
+            Case FUEL_TYPE, IGNITION_TYPE, LAMBDA_DESIRED_TYPE, LAMBDA_CORRECTION_TYPE
                 penSurface = New Pen(Color.DarkOrange, 1)
             Case Else
                 penSurface = New Pen(Color.Yellow, 1)
@@ -740,7 +740,7 @@ Public Class frm3dPlot
                 x1 = Points(i, j).Trans(0)
                 y1 = Points(i, j).Trans(1)
                 Select Case dataTypeFlag
-                    Case DataTypeFuel
+                    Case FUEL_TYPE
                         ' While the matching grid is open, dots take the colour of that grid cell.
                         ' Otherwise they take the table's stored background colour, using the same
                         ' reversed load row.
@@ -751,7 +751,7 @@ Public Class frm3dPlot
                         End If
                         e.FillEllipse(mybrush, x1 - maxPoint, y1 - maxPoint, 2.0! * maxPoint, 2.0! * maxPoint)
 
-                    Case DataTypeIgnition
+                    Case IGNITION_TYPE
                         If garraLio.frmMain.frmIgnitionGrid.Visible Then
                             mybrush = New SolidBrush(garraLio.frmMain.frmIgnitionGrid.Grid(i, LOAD_INDEX_MAX - j).Style.BackColor())
                         Else
@@ -759,7 +759,7 @@ Public Class frm3dPlot
                         End If
                         e.FillEllipse(mybrush, x1 - maxPoint, y1 - maxPoint, 2.0! * maxPoint, 2.0! * maxPoint)
 
-                    Case DataTypeLambdaDesired
+                    Case LAMBDA_DESIRED_TYPE
                         If garraLio.frmMain.frmDesiredLambdaGrid.Visible Then
                             mybrush = New SolidBrush(garraLio.frmMain.frmDesiredLambdaGrid.Grid(i, LOAD_INDEX_MAX - j).Style.BackColor)
                         Else
@@ -768,7 +768,7 @@ Public Class frm3dPlot
                         End If
                         e.FillEllipse(mybrush, x1 - maxPoint, y1 - maxPoint, 2.0! * maxPoint, 2.0! * maxPoint)
 
-                    Case DataTypeLambdaCorrection
+                    Case LAMBDA_CORRECTION_TYPE
                         ' Dots for this type take the fuel table's colours.
                         If garraLio.frmMain.frmFuelGrid.Visible Then
                             mybrush = New SolidBrush(garraLio.frmMain.frmFuelGrid.Grid(i, LOAD_INDEX_MAX - j).Style.BackColor())
@@ -821,7 +821,7 @@ Public Class frm3dPlot
         Label1.Location = New Point(x1, y1)
 
         Select Case dataTypeFlag
-            Case DataTypeFuel, DataTypeIgnition, DataTypeLambdaDesired, DataTypeLambdaCorrection
+            Case FUEL_TYPE, IGNITION_TYPE, LAMBDA_DESIRED_TYPE, LAMBDA_CORRECTION_TYPE
                 ' The red cross joins the diagonal corners of the cell bounded by lookupRpm1/2 and
                 ' lookupLoad1/2, marking the live operating point. Load indices are reversed like
                 ' the table rows. Only the four table types draw it.
@@ -842,7 +842,7 @@ Public Class frm3dPlot
         Dim Cindex As Integer
 
         Select Case dataTypeFlag
-            Case DataTypeFuel
+            Case FUEL_TYPE
                 If garraLio.frmMain.frmFuelGrid.Visible Then
                     pointCount = garraLio.frmMain.frmFuelGrid.Grid.GetCellCount(DataGridViewElementStates.Selected)
                     If pointCount > 0 Then
@@ -857,7 +857,7 @@ Public Class frm3dPlot
                     End If
                 End If
 
-            Case DataTypeIgnition
+            Case IGNITION_TYPE
                 If garraLio.frmMain.frmIgnitionGrid.Visible Then
                     pointCount = garraLio.frmMain.frmIgnitionGrid.Grid.GetCellCount(DataGridViewElementStates.Selected)
                     If pointCount > 0 Then
@@ -870,7 +870,7 @@ Public Class frm3dPlot
 
                 End If
 
-            Case DataTypeLambdaDesired
+            Case LAMBDA_DESIRED_TYPE
 
                 If garraLio.frmMain.frmDesiredLambdaGrid.Visible Then
                     pointCount = garraLio.frmMain.frmDesiredLambdaGrid.Grid.GetCellCount(DataGridViewElementStates.Selected)
@@ -883,7 +883,7 @@ Public Class frm3dPlot
                     End If
                 End If
 
-            Case DataTypeLambdaCorrection
+            Case LAMBDA_CORRECTION_TYPE
                 If frmLambdaArray.Visible Then
                     pointCount = frmLambdaArray.Grid.GetCellCount(DataGridViewElementStates.Selected)
                     If pointCount > 0 Then
@@ -894,7 +894,7 @@ Public Class frm3dPlot
                         e.DrawEllipse(penBlue, x1 - 5.0!, y1 - 5.0!, 10.0!, 10.0!)
                     End If
                 End If
-            Case DataTypeGraphs
+            Case GRAPH_TYPE
 
             Case Else : Debug.Print("fix this")
         End Select
@@ -986,59 +986,59 @@ Public Class frm3dPlot
         Dim i As Integer
 
         Select Case dataTypeFlag
-            Case DataTypeFuel
+            Case FUEL_TYPE
                 Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                 Label1.Text = "Fuel Table"
-                WindowNumber = FormFuelGrid
+                WindowNumber = frm3dFuelPlotWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
-            Case DataTypeIgnition
+            Case IGNITION_TYPE
                 Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                 Label1.Text = "Ignition Table"
-                WindowNumber = FormIgnitionGrid
+                WindowNumber = frm3dIgnitionPlotWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
-            Case DataTypeLambdaCorrection
+            Case LAMBDA_CORRECTION_TYPE
                 Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                 Label1.Text = "Long Term Factor Table"
-                WindowNumber = FormLambdaArray
+                WindowNumber = frm3dLambdaCorrectionWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
-            Case DataTypeLambdaDesired
+            Case LAMBDA_DESIRED_TYPE
                 Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                 Label1.Text = "Target Lambda Table"
-                WindowNumber = FormDesiredLambdaGrid
+                WindowNumber = frm3dLambdaDesiredWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
-            Case DataTypeGraphs
-                ' All graph kinds share the FormGraphs1 slot in saveWindow, so they also share one
+            Case GRAPH_TYPE
+                ' All graph kinds share the frm3dGraphWindowNumber slot in saveWindow, so they also share one
                 ' saved position.
-                WindowNumber = FormGraphs1
+                WindowNumber = frm3dGraphWindowNumber
                 Select Case windowWithFocus
-                    Case FormPwm1 To FormPwm8
-                        i = windowWithFocus - FormPwm1
+                    Case frmPwm0WindowNumber To frmPwm7WindowNumber
+                        i = windowWithFocus - frmPwm0WindowNumber
                         Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                         Label1.Text = "PWM Table #" & i + 1
                         ' Label2 names the green x axis, which LoadTheData fills from yArray; that
                         ' is why yType is used here.
                         Label2.Text = pwmTypeArray(engineData.pwm(i).yType)
                         Label3.Text = pwmTypeArray(engineData.pwm(i).xType)
-                    Case FormCoolantComp
+                    Case frmCompA0WindowNumber
                         Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                         Label1.Text = "Air Temp Comp Fuel"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
-                    Case FormCoolantCompIgn
+                    Case frmCompA1WindowNumber
                         Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                         Label1.Text = "Coolant Temp Comp Fuel"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
-                    Case FormAirComp
+                    Case frmCompA2WindowNumber
                         Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                         Label1.Text = "Air Temp Comp Ign"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
-                    Case FormAirCompIgn
+                    Case frmCompA3WindowNumber
                         Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
                         Label1.Text = "Coolant Temp Comp Ign"
                         Label3.Text = "Load"

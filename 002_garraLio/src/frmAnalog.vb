@@ -40,15 +40,15 @@ Public Class frmAnalog
         SetupFrame()
 
         Me.Text = "Analog Inputs: Modify Fuel/Ignition"
-        windowNumber = 12
+        windowNumber = frmAnalog1WindowNumber
 
     End Sub
 
     Private Sub frmActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        ' 12 matches windowNumber. It marks this window as the target of the main form's
-        ' add/multiply/smooth, and Deactivate resets it to 0.
-        windowWithFocus = 12
-        frmMain.SetupAddMultSmooth(12)
+        ' windowNumber marks this window as the target of the main form's add/multiply/smooth, and
+        ' Deactivate resets it to 0.
+        windowWithFocus = windowNumber
+        frmMain.SetupAddMultSmooth(windowNumber)
         frmMain.draw2Dgraph()
     End Sub
 
@@ -87,17 +87,20 @@ Public Class frmAnalog
         ' finished, and before the combo and grid handlers are meant to act.
         setupFlag = False
 
-        updateFrame()
-
         MoveGridFrame()
 
-        Dim index As Integer
-        For index = 0 To 7
+        updateWindow()
+
+        Me.Visible = True
+    End Sub
+
+    ' Refills the combos and grids from engineData.
+    Public Sub updateWindow()
+        updateFrame()
+        For index As Integer = 0 To 7
             LoadData(index)
             EnableGrids(index)
         Next
-
-        Me.Visible = True
     End Sub
 
     Private Sub updateFrame()

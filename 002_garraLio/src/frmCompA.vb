@@ -43,16 +43,16 @@ Public Class frmCompA
         myIndex = typeFlag
         Select Case typeFlag
             Case 0
-                windowNumber = saveWindows.airFuelComp
+                windowNumber = frmCompA0WindowNumber
                 Me.Text = "Air Temp Compensation - Fuel"
             Case 1
-                windowNumber = saveWindows.waterFuelComp
+                windowNumber = frmCompA1WindowNumber
                 Me.Text = "Coolant Temp Compensation - Fuel"
             Case 2
-                windowNumber = saveWindows.airIgnitionComp
+                windowNumber = frmCompA2WindowNumber
                 Me.Text = "Air Temp Compensation - Ignition"
             Case 3
-                windowNumber = saveWindows.waterIgnitionComp
+                windowNumber = frmCompA3WindowNumber
                 Me.Text = "Coolant Temp Compensation - Ignition"
             Case Else
                 Me.Text = "Unknow Comp Grid"
@@ -90,13 +90,13 @@ Public Class frmCompA
     Private Sub frmActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Select Case myIndex
             Case 0
-                windowWithFocus = saveWindows.airFuelComp
+                windowWithFocus = frmCompA0WindowNumber
             Case 1
-                windowWithFocus = saveWindows.waterFuelComp
+                windowWithFocus = frmCompA1WindowNumber
             Case 2
-                windowWithFocus = saveWindows.airIgnitionComp
+                windowWithFocus = frmCompA2WindowNumber
             Case 3
-                windowWithFocus = saveWindows.waterIgnitionComp
+                windowWithFocus = frmCompA3WindowNumber
             Case Else
                 MsgBox("unknown Case", , )
         End Select
@@ -105,7 +105,7 @@ Public Class frmCompA
     End Sub
 
     Private Sub frmDeactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
-        windowWithFocus = saveWindows.NOWINDOW
+        windowWithFocus = frmMainWindowNumber
     End Sub
 
     ''' <summary>
@@ -115,14 +115,14 @@ Public Class frmCompA
     ''' </summary>
     Private Sub frmFormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            saveWindow(windowNumber).open = OFF
+            saveWindow(windowNumber).open = False
         End If
         saveWindow(windowNumber).windowState = Me.WindowState
 
         If overrideDisposeFlag = True Then
 
             e.Cancel = True
-            Me.Visible = OFF
+            Me.Visible = False
         End If
     End Sub
 
@@ -148,7 +148,7 @@ Public Class frmCompA
             ' Cleared before UpdateText so compEnableCheckChanged responds from here on. It writes
             ' only when the box differs from engineData, so syncing the box from engineData sends
             ' nothing.
-            setupFlag = OFF
+            setupFlag = False
             UpdateText()
             Me.ResumeLayout()
 
@@ -479,7 +479,7 @@ Public Class frmCompA
         ' Check changes are ignored until the controls are built. Only a real change to the enable
         ' flag is sent to the controller. When the setup form is visible, its enables are
         ' refreshed so both forms show the same state.
-        If setupFlag = OFF Then
+        If setupFlag = False Then
             Dim value As Byte
             If compEnable.Checked Then
                 value = 1

@@ -27,7 +27,7 @@ Public Class frmCylinder
   Private Sub frmDeactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
 
     '  save the window with focus
-    windowWithFocus = windowNAME.None
+    windowWithFocus = frmMainWindowNumber
 
   End Sub
 
@@ -173,7 +173,7 @@ Public Class frmCylinder
       .Location = New Point(textBoxSpacingX, labelSpacingY + (1 * labelOffsetY))
       ' Each box shows the stored unit value converted to degrees, so reopening the window always
       ' shows what engineData holds.
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber1))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(0))
       .Text = .myValue.ToString(.myFormat)
       ' The designer's 0 to 100 range is replaced here by -20 to 20 degrees, since negative values
       ' retard the timing.
@@ -184,7 +184,7 @@ Public Class frmCylinder
 
     With MyTextBox10
       .Location = New Point(textBoxSpacingX, labelSpacingY + (2 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber2))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(1))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -193,7 +193,7 @@ Public Class frmCylinder
 
     With MyTextBox11
       .Location = New Point(textBoxSpacingX, labelSpacingY + (3 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber3))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(2))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -202,7 +202,7 @@ Public Class frmCylinder
 
     With MyTextBox12
       .Location = New Point(textBoxSpacingX, labelSpacingY + (4 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber4))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(3))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -211,7 +211,7 @@ Public Class frmCylinder
 
     With MyTextBox13
       .Location = New Point(textBoxSpacingX, labelSpacingY + (5 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber5))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(4))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -220,7 +220,7 @@ Public Class frmCylinder
 
     With MyTextBox14
       .Location = New Point(textBoxSpacingX, labelSpacingY + (6 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber6))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(5))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -229,7 +229,7 @@ Public Class frmCylinder
 
     With MyTextBox15
       .Location = New Point(textBoxSpacingX, labelSpacingY + (7 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber7))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(6))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -238,7 +238,7 @@ Public Class frmCylinder
 
     With MyTextBox16
       .Location = New Point(textBoxSpacingX, labelSpacingY + (8 * labelOffsetY))
-      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber8))
+      .myValue = EcuUnitsToAngle(engineData.cylinderCompIgnitionArray(7))
       .Text = .myValue.ToString(.myFormat)
       .myMaxValue = 20.0!
       .myMinValue = -20.0!
@@ -253,9 +253,9 @@ Public Class frmCylinder
     ' differs, so moving focus without an edit sends nothing.
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox9.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber1) <> temp Then
+    If engineData.cylinderCompIgnitionArray(0) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber1) = temp
+      engineData.cylinderCompIgnitionArray(0) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -267,9 +267,9 @@ Public Class frmCylinder
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox10.SingleValue))
 
     ' Same compare-then-write rule as coil 1, applied to coil 2.
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber2) <> temp Then
+    If engineData.cylinderCompIgnitionArray(1) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber2) = temp
+      engineData.cylinderCompIgnitionArray(1) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -280,9 +280,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox11.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber3) <> temp Then
+    If engineData.cylinderCompIgnitionArray(2) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber3) = temp
+      engineData.cylinderCompIgnitionArray(2) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -293,9 +293,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox12.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber4) <> temp Then
+    If engineData.cylinderCompIgnitionArray(3) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber4) = temp
+      engineData.cylinderCompIgnitionArray(3) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -306,9 +306,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox13.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber5) <> temp Then
+    If engineData.cylinderCompIgnitionArray(4) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber5) = temp
+      engineData.cylinderCompIgnitionArray(4) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -319,9 +319,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox14.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber6) <> temp Then
+    If engineData.cylinderCompIgnitionArray(5) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber6) = temp
+      engineData.cylinderCompIgnitionArray(5) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -332,9 +332,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox15.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber7) <> temp Then
+    If engineData.cylinderCompIgnitionArray(6) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber7) = temp
+      engineData.cylinderCompIgnitionArray(6) = temp
       frmEthernet.WriteSetupBlock()
 
     End If
@@ -345,9 +345,9 @@ Public Class frmCylinder
 
     Dim temp As Int16 = AngleToEcuUnits(Convert.ToSingle(MyTextBox16.SingleValue))
 
-    If engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber8) <> temp Then
+    If engineData.cylinderCompIgnitionArray(7) <> temp Then
 
-      engineData.cylinderCompIgnitionArray(CoilNumberNAME.coilNumber8) = temp
+      engineData.cylinderCompIgnitionArray(7) = temp
       frmEthernet.WriteSetupBlock()
 
     End If

@@ -353,7 +353,7 @@ Partial Module frmEthernet
         'byte	TcDesiredValue( "Trac cntr tgt "	   fmt: "%d"	min: 0.0	max: 0.0);
         frmGlobal.realTimeData.tcDesiredValue = SignedIntConversion(receiveBytes(266), receiveBytes(267))
         ' a wideband reading is scaled by the active stoichiometric ratio
-        If frmGlobal.engineData.lambdaDisplayType = lambdaDisplayTypes.WBO2 Then
+        If frmGlobal.engineData.lambdaDisplayType = DISPLAY_AFR Then
             ' Runs after both lambda words are decoded and after the secondary-table flag is set.
             ' Lambda is already divided by 1000, so a word of 1000 with a ratio of 1470 gives
             ' 1.000 * 1470 / 100 = 14.7. Both values are rescaled in place, so this block must run

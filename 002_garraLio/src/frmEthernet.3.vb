@@ -305,14 +305,14 @@ Partial Module frmEthernet
 
         For rowEx = 0 To rowHi Step 2
             For columnEx = 0 To columnHi Step 2
-                value = encodeColorIndex(arrayData.fuel.backgroundColor(rowEx, columnEx), Values.Fuel)
+                value = encodeColorIndex(arrayData.fuel.backgroundColor(rowEx, columnEx), FUEL_TYPE)
                 If rowEx + 1 <= rowHi Then
-                    value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx + 1, columnEx), Values.Fuel) * 4)
+                    value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx + 1, columnEx), FUEL_TYPE) * 4)
                 End If
                 If columnEx + 1 <= columnHi Then
-                    value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx, columnEx + 1), Values.Fuel) * 16)
+                    value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx, columnEx + 1), FUEL_TYPE) * 16)
                     If rowEx + 1 <= rowHi Then
-                        value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx + 1, columnEx + 1), Values.Fuel) * 64)
+                        value += (encodeColorIndex(arrayData.fuel.backgroundColor(rowEx + 1, columnEx + 1), FUEL_TYPE) * 64)
                     End If
                 End If
                 engineData.extraArray(index) = value
@@ -321,18 +321,18 @@ Partial Module frmEthernet
         Next
 
         'encode ignition array background color = Ignition
-        value = encodeColorIndex(arrayData.ignition.backgroundColor(0, 0), Values.Ignition)
+        value = encodeColorIndex(arrayData.ignition.backgroundColor(0, 0), IGNITION_TYPE)
 
         For rowEx = 0 To rowHi Step 2
             For columnEx = 0 To columnHi Step 2
-                value = encodeColorIndex(arrayData.ignition.backgroundColor(rowEx, columnEx), Values.Ignition)
+                value = encodeColorIndex(arrayData.ignition.backgroundColor(rowEx, columnEx), IGNITION_TYPE)
                 If rowEx + 1 <= rowHi Then
-                    value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx + 1, columnEx), Values.Ignition) * 4)
+                    value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx + 1, columnEx), IGNITION_TYPE) * 4)
                 End If
                 If columnEx + 1 <= columnHi Then
-                    value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx, columnEx + 1), Values.Ignition) * 16)
+                    value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx, columnEx + 1), IGNITION_TYPE) * 16)
                     If rowEx + 1 <= rowHi Then
-                        value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx + 1, columnEx + 1), Values.Ignition) * 64)
+                        value += (encodeColorIndex(arrayData.ignition.backgroundColor(rowEx + 1, columnEx + 1), IGNITION_TYPE) * 64)
                     End If
                 End If
                 engineData.extraArray(index) = value
@@ -343,14 +343,14 @@ Partial Module frmEthernet
         'encode desired lambda array background color = DesiredLambda
         For rowEx = 0 To rowHi Step 2
             For columnEx = 0 To columnHi Step 2
-                value = encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx, columnEx), Values.DesiredLambda)
+                value = encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx, columnEx), LAMBDA_DESIRED_TYPE)
                 If rowEx + 1 <= rowHi Then
-                    value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx + 1, columnEx), Values.DesiredLambda) * 4)
+                    value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx + 1, columnEx), LAMBDA_DESIRED_TYPE) * 4)
                 End If
                 If columnEx + 1 <= columnHi Then
-                    value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx, columnEx + 1), Values.DesiredLambda) * 16)
+                    value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx, columnEx + 1), LAMBDA_DESIRED_TYPE) * 16)
                     If rowEx + 1 <= rowHi Then
-                        value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx + 1, columnEx + 1), Values.DesiredLambda) * 64)
+                        value += (encodeColorIndex(arrayData.desiredLambda.backgroundColor(rowEx + 1, columnEx + 1), LAMBDA_DESIRED_TYPE) * 64)
                     End If
                 End If
                 engineData.extraArray(index) = value
@@ -395,7 +395,7 @@ Partial Module frmEthernet
             For rowEx = 0 To rowHi
                 'use simple linear index -- easier to figure out and faster to execute than fancy polynomial
                 index = (columnEx \ 2) + (rowEx \ 2) * (columnHi \ 2 + 1)
-                arrayData.fuel.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, Values.Fuel)
+                arrayData.fuel.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, FUEL_TYPE)
             Next
         Next
 
@@ -405,7 +405,7 @@ Partial Module frmEthernet
             For rowEx = 0 To rowHi
                 'use simple linear index -- easier to figure out and faster to execute than fancy polynomial
                 index = startAddress + (columnEx \ 2) + (rowEx \ 2) * (columnHi \ 2 + 1)
-                arrayData.ignition.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, Values.Ignition)
+                arrayData.ignition.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, IGNITION_TYPE)
             Next
         Next
 
@@ -415,7 +415,7 @@ Partial Module frmEthernet
             For rowEx = 0 To rowHi
                 'use simple linear index -- easier to figure out and faster to execute than fancy polynomial
                 index = startAddress + (columnEx \ 2) + (rowEx \ 2) * (columnHi \ 2 + 1)
-                arrayData.desiredLambda.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, Values.DesiredLambda)
+                arrayData.desiredLambda.backgroundColor(rowEx, columnEx) = decodeColorIndex(engineData.extraArray(index), columnEx, rowEx, LAMBDA_DESIRED_TYPE)
             Next
         Next
 
@@ -449,15 +449,15 @@ Partial Module frmEthernet
         temp = 0
         Select Case arrayIndex
 
-            Case Values.Fuel
+            Case FUEL_TYPE
                 For index = 0 To 3
                     If value = FuelArrayMarkerColor(index) Then temp = index
                 Next
-            Case Values.Ignition
+            Case IGNITION_TYPE
                 For index = 0 To 3
                     If value = IgnitionArrayMarkerColor(index) Then temp = index
                 Next
-            Case Values.DesiredLambda
+            Case LAMBDA_DESIRED_TYPE
                 For index = 0 To 3
                     If value = DesiredLambdaArrayMarkerColor(index) Then temp = index
                 Next
@@ -496,11 +496,11 @@ Partial Module frmEthernet
         'Index to value Fuel, Timing, DesiredLambda
         Select Case arrayIndex
 
-            Case Values.Fuel
+            Case FUEL_TYPE
                 color = FuelArrayMarkerColor(temp)
-            Case Values.Ignition
+            Case IGNITION_TYPE
                 color = IgnitionArrayMarkerColor(temp)
-            Case Values.DesiredLambda
+            Case LAMBDA_DESIRED_TYPE
                 color = DesiredLambdaArrayMarkerColor(temp)
             Case Else
                 Debug.Print("DecodeColorIndex error ")

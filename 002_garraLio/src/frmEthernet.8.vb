@@ -501,9 +501,9 @@ Partial Module frmEthernet
 
             crcData = 350
 
-            ' The buffer has 357 bytes, and each cut entry takes 6. Payload indices 6 to 356
-            ' therefore hold at most 58 entries (348 bytes). analogCutChannel and analogCutPoints
-            ' need at least as many entries as analogCutType.
+            ' The buffer has 357 bytes: each cut entry takes 6, then each analog input its type and
+            ' its points as words. analogCutChannel and analogCutPoints need at least as many
+            ' entries as analogCutType.
             ReDim udpWriteBuffer(crcData + 6)
             udpWriteBuffer(0) = Asc("P"c)
             udpWriteBuffer(1) = Asc("E"c)
@@ -522,6 +522,15 @@ Partial Module frmEthernet
                 udpWriteBuffer(index + 4) = HighByteSI(engineData.analogCutPoints(x, 1))
                 udpWriteBuffer(index + 5) = LowbyteSI(engineData.analogCutPoints(x, 1))
                 index += 6
+            Next
+            For x = 0 To UBound(engineData.analogInputType)
+                udpWriteBuffer(index) = engineData.analogInputType(x)
+                index += 1
+                For i As Integer = 0 To UBound(engineData.analogInputArray, 2)
+                    udpWriteBuffer(index) = HighByteSI(engineData.analogInputArray(x, i))
+                    udpWriteBuffer(index + 1) = LowbyteSI(engineData.analogInputArray(x, i))
+                    index += 2
+                Next
             Next
 
             rxData = SendUdpData(udpWriteBuffer, -1)

@@ -452,6 +452,8 @@ Partial Module frmGlobal
         ReDim engineData.analogCutType(3)
         ReDim engineData.analogCutChannel(3)
         ReDim engineData.analogCutPoints(3, 1)
+        ReDim engineData.analogInputType(7)
+        ReDim engineData.analogInputArray(7, 9)
         'init analog cut type
         For i As Integer = 0 To 3
             engineData.analogCutType(i) = 0

@@ -223,7 +223,7 @@ Partial Module frmGlobal
         ' SetupWindow runs before UpdateForm, so the input form is rebuilt before its values are
         ' filled in.
         If frmDigitalInput.Visible Then frmDigitalInput.SetupWindow()
-        If frmAnalog1.Visible Then frmAnalog1.updateWindow()
+        If frmAnalog.Visible Then frmAnalog.updateWindow()
         If frmDigitalInput.Visible Then frmDigitalInput.UpdateForm()
         If frmDigitalOutput.Visible Then frmDigitalOutput.UpdateForm()
     End Sub

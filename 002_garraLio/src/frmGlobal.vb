@@ -37,10 +37,10 @@ Partial Module frmGlobal
     ''' Typed As Object, so the value is boxed when stored and converted at run time when used. It
     ''' is Nothing until assigned.
     ''' </summary>
-    Public fontSize8 As Object
-    Public fontSize9 As Object
-    Public fontSize10 As Object
-    Public fontSize12 As Object
+    Public fontSize8 As Object = 8.0F
+    Public fontSize9 As Object = 9.0F
+    Public fontSize10 As Object = 10.0F
+    Public fontSize12 As Object = 12.0F
 
     ''' <summary>
     ''' As Object, like the font sizes above, so it is Nothing until assigned and converted late
@@ -295,6 +295,31 @@ Partial Module frmGlobal
     ''' </summary>
     Public Const DISPLAY_LAMBDA = 0  ' display type lambda
     Public Const DISPLAY_AFR = 1     ' display type afr
+
+    'closed loop lambda settings: the label and text box index in frmLambda
+    Public Const LAMBDA_ZERO As Integer = 0
+    Public Const LAMBDA_FIVE As Integer = 1
+    Public Const LAMBDA_ONE As Integer = 2
+    Public Const LAMBDA_RES_TIME As Integer = 3
+    Public Const LAMBDA_TRANSPORT_DELAY As Integer = 4
+    Public Const LAMBDA_STF_STEP As Integer = 5
+    Public Const LAMBDA_MAX_STF As Integer = 6
+    Public Const LAMBDA_STF_DEADBAND As Integer = 7
+    Public Const LAMBDA_MAX_LTF As Integer = 8
+    Public Const LAMBDA_STF_EVENT As Integer = 9
+    Public Const LAMBDA_LTF_STEP As Integer = 10
+    Public Const LAMBDA_DEADBAND As Integer = 11
+    Public Const LAMBDA_MAX_TPS_RATE As Integer = 12
+    Public Const LAMBDA_MIN_CLT As Integer = 13
+    Public Const LAMBDA_RPM_DEADBAND As Integer = 14
+    Public Const LAMBDA_LOAD_DEADBAND As Integer = 15
+    Public Const LAMBDA_STARTUP_DELAY As Integer = 16
+    Public Const LAMBDA_LOW_OOR_VOLTS As Integer = 17
+    Public Const LAMBDA_HIGH_OOR_VOLTS As Integer = 18
+    Public Const LAMBDA_MIN_LOAD As Integer = 19
+    Public Const LAMBDA_MAX_LOAD As Integer = 20
+    Public Const LAMBDA_MIN_RPM As Integer = 21
+    Public Const LAMBDA_MAX_RPM As Integer = 22
 
     'digital input types
     Public DIGITAL_INPUT_TYPE_OFF As Object

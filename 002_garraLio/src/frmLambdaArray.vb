@@ -262,8 +262,8 @@ Public Class frmLambdaArray
     End Sub
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         Dim label As String
-        If engineData.loadType = LoadTypes.FUEL_LOAD_TYPE_MAP Then
-            If engineData.systemPressureType = UnitSystemPressure.IS_ENGLISH Then
+        If engineData.loadType = LOAD_TYPE_MAP Then
+            If engineData.systemPressureType = PRESSURE_TYPE_PSI Then
                 label = "MAP (psi)"
             Else
                 label = "MAP (kPa)"
@@ -468,7 +468,7 @@ Public Class frmLambdaArray
         xVal = xVal + xDiff
 
         'Adjust the Y cursor dot location to represent the current load
-        If engineData.loadType = LoadTypes.FUEL_LOAD_TYPE_MAP Then
+        If engineData.loadType = LOAD_TYPE_MAP Then
             ' The live value is scaled by 100 for MAP and by 10 for TPS before it is compared with
             ' loadArray values.
             yRelative = realTimeData.map.cal * 100.0!

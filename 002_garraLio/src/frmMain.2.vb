@@ -275,8 +275,8 @@ Partial Public Class frmMain
     End Sub
     Sub OpenAnalog1()
         'bring to front
-        frmAnalog1.SetupWindow()
-        frmAnalog1.BringToFront()
+        frmAnalog.SetupWindow()
+        frmAnalog.BringToFront()
     End Sub
     Sub OpenAccel()
         'bring to front
@@ -716,8 +716,8 @@ Partial Public Class frmMain
             frmUserArray(index).Visible = False
         Next
 
-        frmAnalog1.MdiParent = Me
-        frmAnalog1.Visible = False
+        frmAnalog.MdiParent = Me
+        frmAnalog.Visible = False
 
         frmDigitalInput.MdiParent = Me
         frmDigitalInput.Visible = False
@@ -851,6 +851,30 @@ Partial Public Class frmMain
             SetupAllWindows()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Asks for a direct or networked connection, then searches with frmEthernet.FindTheEcu.
+    ''' Any other answer leaves the unit offline.
+    ''' </summary>
+    Function FindEcu(ByVal displayFoundFlag As Boolean) As Boolean
+        Select Case myMsgBox("Search for ECU?", myMsgBoxType.FindEcu)
+            Case myMsgBoxAnswer.Direct
+                myIpPort = PORT_LOCAL
+            Case myMsgBoxAnswer.Networked
+                myIpPort = PORT_NETWORK
+            Case Else
+                Return False
+        End Select
+        Return frmEthernet.FindTheEcu(displayFoundFlag)
+    End Function
+
+    ''' <summary>
+    ''' Searches again on the connection chosen last, and asks only when none was chosen yet.
+    ''' </summary>
+    Function FindEcuQuick(ByVal displayFoundFlag As Boolean) As Boolean
+        If myIpPort = PORT_NOT_DEFINED Then Return FindEcu(displayFoundFlag)
+        Return frmEthernet.FindTheEcu(displayFoundFlag)
+    End Function
 
     ''' <summary>
     ''' Steps the status icon through frames 0 to 7 and then wraps to 0. myImageList must therefore

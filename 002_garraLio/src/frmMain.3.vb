@@ -272,6 +272,13 @@ Partial Public Class frmMain
 
    End Sub
 
+   ' The MDI client area behind the child windows shows the connection state.
+   Sub SetMainBackGroundColor(ByVal myColor As Color)
+      For Each myControl As Control In Me.Controls
+         If TypeOf myControl Is MdiClient Then myControl.BackColor = myColor
+      Next
+   End Sub
+
    Sub UpdateStatusBar()
       Dim latchedHighs As Long, analogChannel As Integer
       Dim dataLogged As Integer
@@ -520,7 +527,7 @@ Partial Public Class frmMain
       frmCylinder.Visible = False
       frmCylinderFuel.Visible = False
       frmTriggerDiagnostics.Visible = False
-      frmAnalog1.Visible = False
+      frmAnalog.Visible = False
       frmTables.Visible = False
       frmDigitalInput.Visible = False
       frmDigitalOutput.Visible = False

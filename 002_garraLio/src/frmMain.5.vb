@@ -237,6 +237,15 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    ' Offers to save changed settings to the unit's EEPROM before they could be lost.
+    Sub CheckDataChanged()
+        If ecuOnline And dataChangedFlag Then
+            If myMsgBox("Data has changed!" & vbCrLf & "Save to ECU?", myMsgBoxType.YesNo) = myMsgBoxAnswer.Yes Then
+                SaveToEcu()
+            End If
+        End If
+    End Sub
+
     ''' <summary>
     ''' myFlag True enters basic mode: the enable flag is set, advanced windows are hidden and every
     ''' control below is disabled. False leaves it: the basic-mode values are cleared, the basic
@@ -395,7 +404,7 @@ Partial Public Class frmMain
         frmAccel.Visible = False
         frmCylinder.Visible = False
         frmCylinderFuel.Visible = False
-        frmAnalog1.Visible = False
+        frmAnalog.Visible = False
         frmTables.Visible = False
         '
         '   Digital Inputs and Outputs
@@ -453,6 +462,14 @@ Partial Public Class frmMain
         menuPwm6.Text = "Digital Output #6 (" & Trim(engineData.digitalOutputName(5).nameString) & ") - PWM Table"
         menuPwm7.Text = "Digital Output #7 (" & Trim(engineData.digitalOutputName(6).nameString) & ") - PWM Table"
         menuPwm8.Text = "Digital Output #8 (" & Trim(engineData.digitalOutputName(7).nameString) & ") - PWM Table"
+    End Sub
+
+    ' Each PWM menu item is checked while its table is enabled.
+    Public Sub setupPwmChecks()
+        Dim items() As ToolStripMenuItem = {menuPwm1, menuPwm2, menuPwm3, menuPwm4, menuPwm5, menuPwm6, menuPwm7, menuPwm8}
+        For i As Integer = 0 To 7
+            items(i).Checked = (engineData.pwm(i).enable <> 0)
+        Next
     End Sub
     Private Sub menuPwm1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         OpenPwm(0)
@@ -543,6 +560,16 @@ Partial Public Class frmMain
 
         OpenNotes()
 
+    End Sub
+
+    ' The status bar shows the notes that the unit holds in its extra array.
+    Sub SetupEcuNotes()
+        ecuNotesLabel.Text = "Ecu Notes: " & arrayData.infoString
+    End Sub
+
+    Sub OpenNotes()
+        frmNotes.SetupWindow()
+        frmNotes.BringToFront()
     End Sub
 
 

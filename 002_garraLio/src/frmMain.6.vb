@@ -527,5 +527,40 @@ Partial Public Class frmMain
 
         Return status
     End Function
+
+    ''' <summary>
+    ''' Writes the calibration held in engineData and arrayData to the unit. An index of 0 sends
+    ''' everything; 1, 2 or 3 sends only the fuel, ignition or target-lambda table, as the file
+    ''' readers' index means.
+    ''' </summary>
+    Sub SendDataToECU(ByVal index As Integer)
+        If index = 0 Or index = 1 Then frmEthernet.WriteFuelArray(0, UBound(arrayData.fuel.raw, 2), 0, UBound(arrayData.fuel.raw, 1))
+        If index = 0 Or index = 2 Then frmEthernet.WriteIgnitionArray(0, UBound(arrayData.ignition.raw, 2), 0, UBound(arrayData.ignition.raw, 1))
+        If index = 0 Or index = 3 Then frmEthernet.WriteDesiredLambdaArray(0, UBound(arrayData.desiredLambda.raw, 2), 0, UBound(arrayData.desiredLambda.raw, 1))
+        If index <> 0 Then
+            frmEthernet.WriteTableArrays()
+            Exit Sub
+        End If
+        frmEthernet.WriteSetupBlock()
+        frmEthernet.WriteTableArrays()
+        frmEthernet.WriteDigitalArrays()
+        frmEthernet.WriteCompArrays()
+        frmEthernet.WriteIdle()
+        frmEthernet.WriteLambda()
+        frmEthernet.WriteTractionControl()
+        frmEthernet.WriteAnalogArrays()
+        frmEthernet.WriteUserData()
+        For i As Byte = 0 To 7
+            frmEthernet.WritePwm(i)
+            frmEthernet.WriteUserArrays(i)
+        Next
+        For i As Byte = 0 To 3
+            frmEthernet.WriteCompA(i)
+        Next
+    End Sub
+
+    ' PLACEHOLDER (file issue): converts an old file's curve block; selector 0 to 3.
+    Private Sub fixArray(ByVal data() As Short, ByVal selector As Integer)
+    End Sub
 #End Region
 End Class

@@ -1419,5 +1419,75 @@ Partial Public Class frmMain
         Me.PerformLayout()
 
     End Sub
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents MenuStrip As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenDesiredLambdaMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EngineMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuFindEcu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuFindEcuQuick As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuSetupLight As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuStopEngine As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuDiagnostics As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuOutputDiagnostics As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuInputDiagnostics As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuTriggerDiagnostics As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator26 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuStatus As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuTuning As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator25 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuCylinderCompFuel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuMapCompFuel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuOnOff As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator16 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuUser As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator27 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator24 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuCloseCurrentWindow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuCopyToClipboard As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuDataAcqusition As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHelpManual As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuHelpManualChm As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuWireDiagram As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuSystemInfo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator21 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuExtra As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuTest As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menuDebug As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents HelpToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents ecuNotesLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripContainer1 As System.Windows.Forms.ToolStripContainer
+    Friend WithEvents ToolStripAddButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSubButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMultButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripDivideButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSmoothButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator19 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator18 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents menuPwmTable As System.Windows.Forms.ToolStripMenuItem
 #End Region
 End Class

@@ -180,7 +180,7 @@ Public Class frmSystemColors
             Case Else
                 MsgBox("Invalid button")
         End Select
-        Dim myColorDialog As New ColorChooser1
+        Dim myColorDialog As New ColorDialog
         myColorDialog.Color = myColor
         Dim tmpColor As Color
         ' Cancelling keeps the current colour, so the comparison below is false and nothing is

@@ -16,6 +16,44 @@ Partial Public Class frmMain
     Friend WithEvents menuUser6 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents menuUser7 As System.Windows.Forms.ToolStripMenuItem
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' The start: the 3D plots exist before InitData, which hides the fuel plot; the other windows
+    ''' read the data that InitData makes.
+    ''' </summary>
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        frm3DFuelPlot = New frm3dPlot(FUEL_TYPE)
+        frm3DIgnitionPlot = New frm3dPlot(IGNITION_TYPE)
+        frm3DLambdaDesired = New frm3dPlot(LAMBDA_DESIRED_TYPE)
+        frm3DLambdaCorrection = New frm3dPlot(LAMBDA_CORRECTION_TYPE)
+        frm3dGraph = New frm3dPlot(GRAPH_TYPE)
+        InitData()
+        frmFuelGrid = New frmGrid(FUEL_TYPE)
+        frmIgnitionGrid = New frmGrid(IGNITION_TYPE)
+        frmDesiredLambdaGrid = New frmGrid(LAMBDA_DESIRED_TYPE)
+        frmFuelFactors = New frmFactors(FUEL_TYPE)
+        frmIgnitionFactors = New frmFactors(IGNITION_TYPE)
+        ReDim frmPwmArray(7)
+        ReDim frmUserArray(7)
+        ReDim frmCompArray(3)
+        For i As Byte = 0 To 7
+            frmPwmArray(i) = New frmPwm(i)
+            frmUserArray(i) = New frmUser(i)
+        Next
+        For i As Byte = 0 To 3
+            frmCompArray(i) = New frmCompA(i)
+        Next
+        SetupForms()
+        SetupStatusBar()
+        setupMenus()
+        myHelp = New MyHelpProvider
+        myHelp.HelpNamespace = System.IO.Path.Combine(startUpDirectory, HELP_FILE_NAME_CHM)
+        Timer1.Enabled = True
+    End Sub
+
 #Region "menu Handlers"
 
     Private Sub openExtra()
@@ -254,7 +292,7 @@ Partial Public Class frmMain
             Case 68
                 frmCylinderFuel.Visible = False
             Case 52
-                frmAnalog1.Visible = False
+                frmAnalog.Visible = False
             Case 15
                 frmTables.Visible = False
             Case 13

@@ -1,0 +1,8 @@
+' Placeholder until its window is written: only the members its callers use.
+Public Class frmCylinderFuel
+    Inherits System.Windows.Forms.Form
+
+    Public Sub SetupWindow()
+    End Sub
+
+End Class

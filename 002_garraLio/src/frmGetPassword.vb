@@ -1,0 +1,5 @@
+' Placeholder until its window is written: only the members its callers use.
+Public Class frmGetPassword
+    Inherits System.Windows.Forms.Form
+
+End Class
