@@ -205,7 +205,7 @@ Public Class frmColors
         ' Tag holds an Integer. It is read as a String and converted back for indexing.
         Dim i As String = CType(sender, Panel).Tag
         Dim dlg As New System.Windows.Forms.ColorDialog
-        Dim tmp As New ColorChooser1
+        Dim tmp As New ColorDialog
 
         j = True
         If Not j Then

@@ -208,4 +208,148 @@ Module frmGlobal
         myColors(26) = Color.Green
         myColors(27) = Color.White
     End Sub
+    ''' <summary>
+    ''' Reads a data log into rawData(currentFileIndex): a header row "Time (sec)," and the channel
+    ''' names, then one row per sample, each value followed by a comma. Row 0 of data is time.
+    ''' Returns False and adds nothing when the file is not such a log.
+    ''' </summary>
+    Public Function ReadDataFile(ByVal fileName As String) As Boolean
+        Dim fileLines() As String = File.ReadAllLines(fileName)
+        Dim samples As New List(Of String())
+        Dim fields() As String
+        Dim thisData As rawDataType
+        Dim row, column, decimals, maxDecimals As Integer
+        Dim value As Single
+
+        If fileLines.Length = 0 OrElse Not fileLines(0).StartsWith("Time (sec),") Then Return False
+        thisData.name = fileLines(0).TrimEnd(","c).Split(","c)
+        For row = 1 To fileLines.Length - 1
+            If fileLines(row).Trim() <> "" Then
+                fields = fileLines(row).TrimEnd(","c).Split(","c)
+                If fields.Length <> thisData.name.Length Then Return False
+                samples.Add(fields)
+            End If
+        Next
+        If samples.Count = 0 Then Return False
+
+        thisData.fileName = fileName
+        thisData.fileNameNoPath = Path.GetFileName(fileName)
+        thisData.points = samples.Count
+        ReDim thisData.data(UBound(thisData.name), samples.Count - 1)
+        ReDim thisData.min(UBound(thisData.name))
+        ReDim thisData.max(UBound(thisData.name))
+        ReDim thisData.format(UBound(thisData.name))
+        For column = 0 To UBound(thisData.name)
+            maxDecimals = 0
+            For row = 0 To samples.Count - 1
+                If Not Single.TryParse(samples(row)(column), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then Return False
+                thisData.data(column, row) = value
+                If row = 0 OrElse value < thisData.min(column) Then thisData.min(column) = value
+                If row = 0 OrElse value > thisData.max(column) Then thisData.max(column) = value
+                decimals = samples(row)(column).Trim().Length - samples(row)(column).Trim().IndexOf(".") - 1
+                If samples(row)(column).Contains(".") And decimals > maxDecimals Then maxDecimals = decimals
+            Next
+            ' the display format keeps as many decimals as the file gives
+            thisData.format(column) = "0" & If(maxDecimals > 0, "." & New String("0"c, maxDecimals), "")
+        Next
+
+        ReDim Preserve rawData(currentFileIndex)
+        rawData(currentFileIndex) = thisData
+        currentFileIndex += 1
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Builds a figure from channels given as rawData index and data row. Single and overlay put
+    ''' every line on one axis, multi stacks one axis per channel, and cross plots the other
+    ''' channels against the first one.
+    ''' </summary>
+    Public Function MakeFigure(ByVal plotType As Integer, ByVal fileIndex() As Integer, ByVal columnIndex() As Integer) As figureType
+        Dim thisFigure As figureType
+        Dim thisAxis As axisType
+        Dim thisLine As lineType
+        Dim axisCount, lineCount, firstLine, axisIndex, lineIndex, k, cursorIndex As Integer
+        Dim lastIndex As Long
+
+        If plotType = PLOT_TYPE_MULTI Then axisCount = fileIndex.Length Else axisCount = 1
+        If plotType = PLOT_TYPE_CROSS Then firstLine = 1 Else firstLine = 0
+        lineCount = (fileIndex.Length - firstLine) \ axisCount
+        thisFigure.plotType = plotType
+        thisFigure.caption = Choose(plotType + 1, "Single", "Multi", "Cross", "Overlay") & ": " & rawData(fileIndex(0)).fileNameNoPath
+        ReDim thisFigure.Axis(axisCount - 1)
+        For axisIndex = 0 To axisCount - 1
+            thisAxis = New axisType
+            ReDim thisAxis.lines(lineCount - 1)
+            ReDim thisAxis.cursor(1)
+            thisAxis.yLabel = ""
+            thisAxis.backColor = myColors(PLOT_BACKGROUND_COLOR_INDEX)
+            thisAxis.lineColor = myColors(PLOT_AXIS_COLOR_INDEX)
+            For lineIndex = 0 To lineCount - 1
+                ' one of axisIndex and lineIndex is always 0
+                k = firstLine + axisIndex + lineIndex
+                thisLine = New lineType
+                lastIndex = rawData(fileIndex(k)).points - 1
+                If plotType = PLOT_TYPE_CROSS Then
+                    lastIndex = Math.Min(lastIndex, rawData(fileIndex(0)).points - 1)
+                    thisLine.xData = ChannelData(fileIndex(0), columnIndex(0), lastIndex)
+                    thisLine.xFormat = rawData(fileIndex(0)).format(columnIndex(0))
+                    thisAxis.title = rawData(fileIndex(0)).name(columnIndex(0))
+                Else
+                    thisLine.xData = ChannelData(fileIndex(k), 0, lastIndex)
+                    thisLine.xFormat = rawData(fileIndex(k)).format(0)
+                    thisAxis.title = rawData(fileIndex(k)).name(0)
+                End If
+                thisLine.yData = ChannelData(fileIndex(k), columnIndex(k), lastIndex)
+                thisLine.yFormat = rawData(fileIndex(k)).format(columnIndex(k))
+                ReDim thisLine.xScreen(lastIndex)
+                ReDim thisLine.yScreen(lastIndex)
+                thisLine.xStartIndex = 0
+                thisLine.xEndIndex = lastIndex
+                thisLine.yLabel = rawData(fileIndex(k)).name(columnIndex(k))
+                thisLine.fileName = rawData(fileIndex(k)).fileNameNoPath
+                thisLine.LineColor = myColors(PLOT_LINE_1_COLOR_INDEX + lineIndex)
+                thisAxis.lines(lineIndex) = thisLine
+                thisAxis.yLabel &= If(lineIndex > 0, ", ", "") & thisLine.yLabel
+            Next
+            For cursorIndex = 0 To 1
+                ReDim thisAxis.cursor(cursorIndex).index(lineCount - 1)
+                ReDim thisAxis.cursor(cursorIndex).xData(lineCount - 1)
+                ReDim thisAxis.cursor(cursorIndex).yData(lineCount - 1)
+                ReDim thisAxis.cursor(cursorIndex).validData(lineCount - 1)
+            Next
+            thisFigure.Axis(axisIndex) = thisAxis
+        Next
+        Return thisFigure
+    End Function
+
+    Private Function ChannelData(ByVal fileIndex As Integer, ByVal columnIndex As Integer, ByVal lastIndex As Long) As Single()
+        Dim values(lastIndex) As Single
+        Dim i As Long
+        For i = 0 To lastIndex
+            values(i) = rawData(fileIndex).data(columnIndex, i)
+        Next
+        Return values
+    End Function
+
+    ''' <summary>
+    ''' Shows a figure in the first free plot window slot and returns the slot, or -1 with a
+    ''' message when MAX_FIGURES are open.
+    ''' </summary>
+    Public Function ShowFigure(ByVal thisFigure As figureType) As Integer
+        Dim n As Integer
+        If myPlot Is Nothing Then ReDim myPlot(MAX_FIGURES - 1)
+        For n = 0 To MAX_FIGURES - 1
+            If myPlot(n) Is Nothing OrElse Not myPlot(n).activeFlag Then Exit For
+        Next
+        If n = MAX_FIGURES Then
+            MsgBox(MAX_FIGURES_STRING, MsgBoxStyle.Exclamation, msgBoxTitle)
+            Return -1
+        End If
+        thisFigure.number = n
+        myPlot(n) = New frmPlot(n)
+        myPlot(n).figure = thisFigure
+        myPlot(n).MdiParent = frmMain
+        myPlot(n).SetupWindow()
+        Return n
+    End Function
 End Module
