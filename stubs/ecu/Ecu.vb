@@ -319,8 +319,7 @@ Module EcuStandIn
                 End If
                 Return OK(q)
         End Select
-        Console.WriteLine("unknown command 0x" & Hex2(cmd))
-        Return Nothing
+        Return Nothing ' a command this stand-in does not know
     End Function
 
     ' Setup block 0x1E: its fields are read back through 0x08, 0x09, 0x3D and 0x40.
