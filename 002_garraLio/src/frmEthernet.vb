@@ -30,13 +30,13 @@ Partial Module frmEthernet
             Case 2 'Direct connection
 
 
-                sendingUdpClient.Connect("169.254.112.101", 54321)
+                sendingUdpClient.Connect(My.Settings.EcuDirectAddress, My.Settings.EcuPort)
 
 
 
             Case 1 'Network
 
-                sendingUdpClient.Connect("255.255.255.255", 54321)
+                sendingUdpClient.Connect(My.Settings.EcuNetworkAddress, My.Settings.EcuPort)
 
             Case Else
                 MsgBox("Unknown Port")
@@ -64,14 +64,14 @@ Partial Module frmEthernet
         Select Case frmGlobal.myIpPort
             Case 2 'Direct connection
                 Try
-                    sendingUdpClient.Connect("169.254.112.101", 54321)
+                    sendingUdpClient.Connect(My.Settings.EcuDirectAddress, My.Settings.EcuPort)
                 Catch e As Exception
                     errorCount = 10
                     frmMain.myMsgBox("Connection Error - No network Found" & vbCrLf & vbCrLf & e.Message, myMsgBoxType.Critical)
                 End Try
             Case 1 'Network
                 Try
-                    sendingUdpClient.Connect("255.255.255.255", 54321)
+                    sendingUdpClient.Connect(My.Settings.EcuNetworkAddress, My.Settings.EcuPort)
                 Catch e As Exception
                     errorCount = 10
                     frmMain.myMsgBox("Connection Error - No Network Found" & vbCrLf & vbCrLf & e.Message, myMsgBoxType.Critical)
@@ -87,7 +87,7 @@ Partial Module frmEthernet
         ' A unit at the direct-connection address that answers a broadcast search is reported as
         ' code 4, which tells the user to connect directly.
         If (errorCount = 1) And (frmGlobal.myIpPort = 1) Then
-            If destIpAddress = "169.254.112.101" Then
+            If destIpAddress = My.Settings.EcuDirectAddress Then
                 errorCount = 4
             End If
         End If
@@ -152,7 +152,7 @@ Partial Module frmEthernet
         If frmGlobal.ecuOnline Then
             ' Switches the sending client from the search target to the unit's own address, so
             ' later sends are unicast.
-            sendingUdpClient.Connect(destIpAddress, 54321)
+            sendingUdpClient.Connect(destIpAddress, My.Settings.EcuPort)
 
             GetEcuData()
 
@@ -433,12 +433,12 @@ Partial Module frmEthernet
             myAnswer = frmMain.myMsgBox("Search for ECU?", myMsgBoxType.FindEcu)
             If (myAnswer = 3) Then ' Board Net
                 frmGlobal.myIpPort = 2
-                sendingUdpClient.Connect("169.254.112.101", 54321)
+                sendingUdpClient.Connect(My.Settings.EcuDirectAddress, My.Settings.EcuPort)
 
             End If
             If (myAnswer = 4) Then ' Universal Net
                 frmGlobal.myIpPort = 1
-                sendingUdpClient.Connect("255.255.255.255", 54321)
+                sendingUdpClient.Connect(My.Settings.EcuNetworkAddress, My.Settings.EcuPort)
 
 
             End If

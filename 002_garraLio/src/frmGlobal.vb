@@ -82,7 +82,7 @@ Partial Module frmGlobal
     Public LOAD_INDEX_MAX As Object   'number arrayData.load compare index in fuel and ignition table
 
     'current main array
-    Public myArray() As Byte
+    Public myArray(15) As Byte
 
 
     Public myDegChar As Object
@@ -702,7 +702,7 @@ Partial Module frmGlobal
 
     'ethernet timeout
     Public ethernetTimeOutArray() As String
-    Public ethernetTimeOutValue As Integer
+    Public ethernetTimeOutValue As Integer = 1000
 
     'indicators for the types of arrays in the listboxes
     'in map editor

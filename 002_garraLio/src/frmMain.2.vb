@@ -389,7 +389,7 @@ Partial Public Class frmMain
         frmDigitalNames.SetupWindow()
         frmDigitalNames.BringToFront()
     End Sub
-    Private Sub menuDigitalNames_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDigitalNames_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDigitalNames.Click
         openDigitalNames()
     End Sub
     Sub OpenDigitalInput()
@@ -493,19 +493,19 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub ToolStripMultButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMultButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMultButton.Click
         AddMultiply(3)
     End Sub
 
-    Private Sub ToolStripDivideButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripDivideButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripDivideButton.Click
         AddMultiply(4)
     End Sub
 
-    Private Sub ToolStripSubButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripSubButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripSubButton.Click
         AddMultiply(2)
     End Sub
 
-    Private Sub ToolStripMenuAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripAddButton.Click
         AddMultiply(1)
     End Sub
 
@@ -625,7 +625,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub ToolStripSmoothButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripSmoothButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripSmoothButton.Click
         Smooth()
     End Sub
 
@@ -833,7 +833,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub menuFindEcuQuick_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuFindEcuQuick_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuFindEcuQuick.Click
         ' ecuOnline is overwritten on every search, and a failed search marks the controller
         ' offline. Windows are reopened only after a successful search, because their setup reads
         ' controller data.
@@ -843,7 +843,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub ToolStripMenuFindEcu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuFindEcu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFindEcu.Click
         ' Full search. Like the quick search, it overwrites ecuOnline and reopens windows only on
         ' success.
         ecuOnline = FindEcu(True)

@@ -23,7 +23,7 @@ Partial Public Class frmMain
 
 #Region "Timer"
 
-   Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
       ' Skips the whole tick while a real-time read is still pending. The modal message boxes and
       ' DoEvents-based delays can let ticks arrive again before the previous one has finished.
@@ -406,12 +406,12 @@ Partial Public Class frmMain
 
    End Sub
 
-   Private Sub StatusBarLabel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub StatusBarLabel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles StatusBarLabel1.Click, StatusBarLabel2.Click, StatusBarLabel3.Click, StatusBarLabel4.Click, StatusBarLabel5.Click, StatusBarLabel6.Click
       OpenStatus()
    End Sub
 #End Region
 
-   Private Sub UpdateFirmware_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub UpdateFirmware_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateFirmware.Click
       ' myIpPort = 0 means no unit has been found, so there is nothing to load firmware into.
       If myIpPort = 0 Then
          myMsgBox("Please Find the ECU", myMsgBoxType.Critical)
@@ -442,7 +442,7 @@ Partial Public Class frmMain
       Timer3.Enabled = False
    End Sub
 
-   Private Sub Timer3_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub Timer3_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer3.Tick
       Timer3Count += 1
    End Sub
 
@@ -462,7 +462,7 @@ Partial Public Class frmMain
       Timer2.Enabled = False
    End Sub
 
-   Private Sub Timer2_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub Timer2_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer2.Tick
       Timer2Count += 1
    End Sub
 
@@ -488,15 +488,15 @@ Partial Public Class frmMain
       End If
    End Sub
 
-   Private Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click
       SaveToEcu()
    End Sub
 
-   Private Sub MenuSaveEcuData_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub MenuSaveEcuData_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuSaveEcuData.Click
       SaveToEcu()
    End Sub
 
-   Private Sub MenuStopEngine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub MenuStopEngine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuStopEngine.Click
       If (ecuOnline) Then
          frmEthernet.StopEngine()
       End If
@@ -576,7 +576,7 @@ Partial Public Class frmMain
    End Sub
 
 #Region "Markers"
-   Private Sub MarkerButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub MarkerButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MarkerButton1.Click, MarkerButton2.Click, MarkerButton3.Click, MarkerButton4.Click
       ' The marker colour is the clicked button's own BackColor, as set by SetupMarkers.
       Dim senderColor As Drawing.Color = CType(sender, ToolStripButton).BackColor
       ' windowWithFocus codes: 1 = fuel grid, 2 = ignition grid, 19 = desired lambda grid. Clicks
@@ -671,7 +671,7 @@ Partial Public Class frmMain
 
    End Sub
 
-   Private Sub ToolStripAddSubText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub ToolStripAddSubText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripAddSubText.LostFocus
       Dim addSub As Single
       Dim myControl As MyToolStripTextBox = CType(sender, MyToolStripTextBox)
 
@@ -702,7 +702,7 @@ Partial Public Class frmMain
 
    End Sub
 
-   Private Sub ToolStripMultDivideText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+   Private Sub ToolStripMultDivideText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMultDivideText.LostFocus
       Dim multDivide As Single
 
       Dim myControl As MyToolStripTextBox = CType(sender, MyToolStripTextBox)

@@ -612,7 +612,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Password menu
     ' ---------------------------------------------------------------------------------------
-    Private Sub MenuPassword_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub MenuPassword_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuPassword.Click
         frmPassword.ShowDialog(Me)
         frmPassword.Dispose()
     End Sub

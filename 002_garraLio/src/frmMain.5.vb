@@ -103,28 +103,28 @@ Partial Public Class frmMain
         End Try
     End Function
     Private Sub ContentsToolStripMenuItem_Click(ByVal sender As System.Object, _
-        ByVal e As System.EventArgs)
+        ByVal e As System.EventArgs) Handles menuHelpManual.Click
 
         OpenBrowserHelpFile()
 
     End Sub
     Private Sub HelpToolStripButton_Click(ByVal sender As System.Object, _
-        ByVal e As System.EventArgs)
+        ByVal e As System.EventArgs) Handles HelpToolStripButton.Click
 
         OpenBrowserHelpFile()
 
     End Sub
-    Private Sub MenuRealTimePlot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuRealTimePlot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuRealTimePlot.Click
         OpenRealTimePlot()
     End Sub
     Private Sub MenuLambdaArray_Click(ByVal sender As System.Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles MenuLambdaArray.Click
         OpenLambdaArray()
     End Sub
-    Private Sub Menu3dLambdaCorrection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Menu3dLambdaCorrection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dLambdaCorrection.Click
         Open3dLambdaCorrectionPlot()
     End Sub
-    Private Sub Menu3dLambdaDesired_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Menu3dLambdaDesired_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dLambdaDesired.Click
         Open3dLambdaDesiredPlot()
     End Sub
     Sub UpdateOpenWindows()
@@ -197,21 +197,21 @@ Partial Public Class frmMain
         menuBasic.Visible = temp
         ToolStripSeparator12.Visible = temp
     End Sub
-    Private Sub menuUserData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUserData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUserData.Click
         OpenDataUser()
 
 
     End Sub
 
-    Private Sub menuSetupUserSensors_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSetupUserSensors_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSetupUserSensors.Click
         OpenDataAcquisitionSetup()
     End Sub
 
-    Private Sub menuDataAcqChannel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDataAcqChannel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDataAcqChannel.Click
         OpenDataAcquisitionChannel()
     End Sub
 
-    Private Sub menuDataAcq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuDataAcq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuDataAcq.Click
         OpenDataAcquisition()
     End Sub
 
@@ -221,11 +221,11 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub menuPeakAndHold_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPeakAndHold_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPeakAndHold.Click
         OpenPeakAndHold()
     End Sub
 
-    Private Sub menuBasic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuBasic_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuBasic.Click
         ' CheckDataChanged runs before the password dialog, ahead of any mode switch that follows
         ' it.
         CheckDataChanged()
@@ -471,35 +471,35 @@ Partial Public Class frmMain
             items(i).Checked = (engineData.pwm(i).enable <> 0)
         Next
     End Sub
-    Private Sub menuPwm1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm1.Click
         OpenPwm(0)
     End Sub
 
-    Private Sub menuPwm2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm2.Click
         OpenPwm(1)
     End Sub
 
-    Private Sub menuPwm3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm3.Click
         OpenPwm(2)
     End Sub
 
-    Private Sub menuPwm4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm4.Click
         OpenPwm(3)
     End Sub
 
-    Private Sub menuPwm5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm5.Click
         OpenPwm(4)
     End Sub
 
-    Private Sub menuPwm6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm6.Click
         OpenPwm(5)
     End Sub
 
-    Private Sub menuPwm7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm7.Click
         OpenPwm(6)
     End Sub
 
-    Private Sub menuPwm8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuPwm8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPwm8.Click
         OpenPwm(7)
     End Sub
     Public Sub openUser(ByVal index As Byte)
@@ -541,11 +541,11 @@ Partial Public Class frmMain
         frmCompArray(index).BringToFront()
     End Sub
 
-    Private Sub menuResetWindowPositions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuResetWindowPositions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuResetWindowPositions.Click
         ResetWindowPositions()
     End Sub
 
-    Private Sub menuCloseAllWindows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCloseAllWindows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCloseAllWindows.Click
         CloseAllWindows()
 
         ' saveWindow must have at least 70 entries, 0 to 69. windowState goes back to Normal so no
@@ -556,7 +556,7 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    Private Sub menuEcuNotes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuEcuNotes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuEcuNotes.Click
 
         OpenNotes()
 
@@ -573,12 +573,12 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
         SaveToEcu()
     End Sub
 
 
-    Private Sub frmMain_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmMain_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Keeps ToolStrip3 against the right edge of the client area as the window is resized.
         Me.ToolStrip3.Left = Me.ClientSize.Width - Me.ToolStrip3.Width
     End Sub
@@ -590,19 +590,19 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub menuAFcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuAFcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuAFcomp.Click
         OpenCompA(0)
     End Sub
 
-    Private Sub menuCFcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCFcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCFcomp.Click
         OpenCompA(1)
     End Sub
 
-    Private Sub menuAIcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuAIcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuAIcomp.Click
         OpenCompA(2)
     End Sub
 
-    Private Sub menuCIcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCIcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCIcomp.Click
         OpenCompA(3)
     End Sub
 End Class

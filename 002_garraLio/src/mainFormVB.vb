@@ -64,46 +64,154 @@ Partial Public Class frmMain
         frmExtra.BringToFront()
     End Sub
 
+    Private Sub MenuSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSetup.Click
+        OpenSetup()
+    End Sub
+
+    Private Sub MenuSetupSensors_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSetupSensors.Click
+        OpenSensor()
+    End Sub
+
+    Private Sub MenuSetupTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSetupTables.Click
+        OpenTables()
+    End Sub
+
+    Private Sub MenuSetupYfz_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSetupYfz.Click
+        OpenYfz()
+    End Sub
+
+    Private Sub MenuOutputDiagnostics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuOutputDiagnostics.Click
+        OpenOutputDiagnostics()
+    End Sub
+
+    Private Sub MenuInputDiagnostics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuInputDiagnostics.Click
+        OpenInputDiagnostics()
+    End Sub
+
+    Private Sub MenuTriggerDiagnostics_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuTriggerDiagnostics.Click
+        OpenTriggerDiagnostics()
+    End Sub
+
+    Private Sub MenuStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuStatus.Click
+        OpenStatus()
+    End Sub
+
+    Private Sub MenuFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFuel.Click
+        OpenFuelGrid()
+    End Sub
+
+    Private Sub MenuIgnition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuIgnition.Click
+        OpenIgnitionGrid()
+    End Sub
+
+    Private Sub MenuDesiredLambda_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuDesiredLambda.Click
+        OpenDesiredLambdaGrid()
+    End Sub
+
+    Private Sub MenuLambdaControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuLambdaControl.Click
+        OpenLambda()
+    End Sub
+
+    Private Sub MenuCylinderComp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCylinderComp.Click
+        OpenCylinder()
+    End Sub
+
+    Private Sub MenuAWBcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuAWBcomp.Click
+        OpenComp()
+    End Sub
+
+    Private Sub MenuSADcomp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSADcomp.Click
+        OpenAccel()
+    End Sub
+
+    Private Sub menuOnOff_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuOnOff.Click
+        openDigitalOutput()
+    End Sub
+
+    Private Sub MenuIac_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuIac.Click
+        OpenIac()
+    End Sub
+
+    Private Sub MenuDigitalInputs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuDigitalInputs.Click
+        OpenDigitalInput()
+    End Sub
+
+    Private Sub MenuData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuData.Click
+        OpenDataGrid()
+    End Sub
+
+    Private Sub Menu3dFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dFuel.Click
+        Open3dFuelPlot()
+    End Sub
+
+    Private Sub Menu3dIgnition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu3dIgnition.Click
+        Open3dIgnitionPlot()
+    End Sub
+
+    Private Sub MenuFuelFactors_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFuelFactors.Click
+        OpenFuelFactors()
+    End Sub
+
+    Private Sub MenuIgnitionFactor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuIgnitionFactor.Click
+        OpenIgnitionFactors()
+    End Sub
+
+    Private Sub MenuSystemColors_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSystemColors.Click
+        OpenSystemColors()
+    End Sub
+
+    Private Sub FuelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FuelButton.Click
+        OpenFuelGrid()
+    End Sub
+
+    Private Sub IgnitionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IgnitionButton.Click
+        OpenIgnitionGrid()
+    End Sub
+
+    Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
+        myMsgBox(mainWindowLabel, myMsgBoxType.Ok)
+    End Sub
+
 #Region "menuSpecial Handlers"
-    Private Sub menuExtra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuExtra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuExtra.Click
         openExtra()
     End Sub
 
-    Private Sub menuFuelAngle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuFuelAngle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuFuelAngle.Click
         OpenFuelAngle()
     End Sub
 
-    Private Sub menuWireDiagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuWireDiagram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuWireDiagram.Click
         OpenBrowserWireDiagram()
     End Sub
 
 #End Region
 
 #Region "menuView Handlers"
-    Private Sub menuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTest.Click
         frmTest.MdiParent = Me
         frmTest.Show()
     End Sub
 
-    Private Sub menuTractionControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuTractionControl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuTractionControl.Click
         OpenTractionControl()
     End Sub
 
 
-    Private Sub ResetEepromMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ResetEepromMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetEepromMenu.Click
         ' ShowDialog blocks until the reset window closes; disposing it afterwards means the next
         ' use of frmReset gets a new form.
         frmReset.ShowDialog(Me)
         frmReset.Dispose()
     End Sub
 
-    Private Sub menuSecondaryTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSecondaryTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSecondaryTables.Click
         OpenSecondaryTables()
     End Sub
 
 #End Region
 
-    Private Sub menuCopyToClipboard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCopyToClipboard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCopyToClipboard.Click
         Dim winImage As Bitmap
         Dim g As Graphics
         Dim myRectangle As Rectangle
@@ -147,70 +255,70 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub menuSystemInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSystemInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSystemInfo.Click
         frmSystem.MdiParent = Me
         frmSystem.Show()
     End Sub
 
 #Region "main Screen Events"
-    Private Sub menu2DGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu2DGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu2DGraph.Click
         Open2dGraph()
     End Sub
 
-    Private Sub menu3dGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu3dGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu3dGraph.Click
         Open3dGraph()
     End Sub
 
-    Private Sub menuEthernetSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuEthernetSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuEthernetSetup.Click
         OpenEthernetSetup()
     End Sub
 
-    Private Sub menuMapCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuMapCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuMapCompFuel.Click
         openCompMap()
     End Sub
 
-    Private Sub menuUser0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser0.Click
         openUser(0)
     End Sub
 
-    Private Sub menuUser1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser1.Click
         openUser(1)
     End Sub
 
-    Private Sub menuUser2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser2.Click
         openUser(2)
     End Sub
 
-    Private Sub menuUser3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser3.Click
         openUser(3)
     End Sub
 
-    Private Sub menuUser4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser4.Click
         openUser(4)
     End Sub
 
-    Private Sub menuUser5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser5.Click
         openUser(5)
     End Sub
 
-    Private Sub menuUser6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser6.Click
         openUser(6)
     End Sub
 
-    Private Sub menuUser7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUser7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUser7.Click
         openUser(7)
     End Sub
 
 
-    Private Sub menuUserCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuUserCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuUserCut.Click
         OpenAnalog1()
     End Sub
 
-    Private Sub menuSetupLight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuSetupLight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSetupLight.Click
         OpenLight()
     End Sub
 
-    Private Sub menuCylinderCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuCylinderCompFuel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuCylinderCompFuel.Click
         OpenCylinderFuel()
     End Sub
 
@@ -426,14 +534,14 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub menuCloseCurrentWindow_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menuCloseCurrentWindow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuCloseCurrentWindow.Click
         closeCurrentWindow()
     End Sub
 
 
 #End Region
 
-    Private Sub menuDebug_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menuDebug_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menuDebug.Click
         frmDebug.MdiParent = Me
         frmDebug.Show()
         frmDebug.displayString("Debug Start", True)
@@ -442,7 +550,7 @@ Partial Public Class frmMain
 
 #Region "help menu"
 
-    Private Sub menuHelpManualChm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menuHelpManualChm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuHelpManualChm.Click
         Debug.Print("Help")
         ' displayHelp takes the topic id as a string.
         displayHelp(CStr(10001))

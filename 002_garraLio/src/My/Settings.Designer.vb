@@ -43,6 +43,36 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ' the units address on a direct connection
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("169.254.112.101")> _
+        Public ReadOnly Property EcuDirectAddress() As String
+            Get
+                Return CType(Me("EcuDirectAddress"), String)
+            End Get
+        End Property
+
+        ' where a networked search is sent
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("255.255.255.255")> _
+        Public ReadOnly Property EcuNetworkAddress() As String
+            Get
+                Return CType(Me("EcuNetworkAddress"), String)
+            End Get
+        End Property
+
+        ' the units UDP port
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("54321")> _
+        Public ReadOnly Property EcuPort() As Integer
+            Get
+                Return CType(Me("EcuPort"), Integer)
+            End Get
+        End Property
     End Class
 End Namespace
 
