@@ -505,7 +505,7 @@ Partial Public Class frmMain
    ''' <summary>
    ''' Unlike stop engine, the reboot is sent without checking ecuOnline.
    ''' </summary>
-   Private Sub MenuReboot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+   Private Sub MenuReboot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuReboot.Click
       frmEthernet.SendReboot()
    End Sub
 #End Region

@@ -37,6 +37,7 @@ Partial Public Class frmMain
         Me.menuSetupLight = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator11 = New System.Windows.Forms.ToolStripSeparator
         Me.MenuStopEngine = New System.Windows.Forms.ToolStripMenuItem
+        Me.MenuReboot = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuDiagnostics = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuOutputDiagnostics = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuInputDiagnostics = New System.Windows.Forms.ToolStripMenuItem
@@ -321,7 +322,7 @@ Partial Public Class frmMain
         '
         'EngineMenu
         '
-        Me.EngineMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuFindEcu, Me.menuFindEcuQuick, Me.MenuSetup, Me.MenuSetupSensors, Me.menuSetupUserSensors, Me.menuDigitalNames, Me.MenuSetupTables, Me.MenuSetupYfz, Me.menuSetupLight, Me.ToolStripSeparator11, Me.MenuStopEngine})
+        Me.EngineMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuFindEcu, Me.menuFindEcuQuick, Me.MenuSetup, Me.MenuSetupSensors, Me.menuSetupUserSensors, Me.menuDigitalNames, Me.MenuSetupTables, Me.MenuSetupYfz, Me.menuSetupLight, Me.ToolStripSeparator11, Me.MenuStopEngine, Me.MenuReboot})
         Me.EngineMenu.Name = "EngineMenu"
         Me.EngineMenu.Size = New System.Drawing.Size(55, 20)
         Me.EngineMenu.Text = "&Engine"
@@ -394,6 +395,9 @@ Partial Public Class frmMain
         Me.MenuStopEngine.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.K), System.Windows.Forms.Keys)
         Me.MenuStopEngine.Size = New System.Drawing.Size(199, 22)
         Me.MenuStopEngine.Text = "Stop Engine"
+        Me.MenuReboot.Name = "MenuReboot"
+        Me.MenuReboot.Size = New System.Drawing.Size(199, 22)
+        Me.MenuReboot.Text = "Reboot ECU"
         '
         'MenuDiagnostics
         '
@@ -1433,6 +1437,7 @@ Partial Public Class frmMain
     Friend WithEvents menuSetupLight As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents MenuStopEngine As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuReboot As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuDiagnostics As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuOutputDiagnostics As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuInputDiagnostics As System.Windows.Forms.ToolStripMenuItem
