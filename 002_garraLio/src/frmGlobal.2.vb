@@ -13,6 +13,7 @@ Partial Module frmGlobal
         numberOfCoilsAndInjectors = -1
         bootLoadModeFlag = False    'init to normal code
         OverridePaintFlag = False
+        overrideDisposeFlag = True
         dataChangedFlag = False
         useHelpFileFlag = False
         myIpPort = 0
@@ -48,6 +49,13 @@ Partial Module frmGlobal
         ReDim arrayData.fuel.raw(arrayData.rpmPoints, arrayData.loadPoints)
         ReDim arrayData.fuel.cal(arrayData.rpmPoints, arrayData.loadPoints)
         ReDim arrayData.fuel.backgroundColor(arrayData.rpmPoints, arrayData.loadPoints)
+
+        ReDim undoFuelArrayFlag(9)
+        ReDim undoFuelArray(arrayData.rpmPoints, arrayData.loadPoints, 9)
+        ReDim undoIgnitionArrayFlag(9)
+        ReDim undoIgnitionArray(arrayData.rpmPoints, arrayData.loadPoints, 9)
+        ReDim undoLambdaArrayFlag(9)
+        ReDim undoLambdaArray(arrayData.rpmPoints, arrayData.loadPoints, 9)
 
         'create a 1D array for the RPM labels
         ReDim arrayData.rpmArray(0 To arrayData.rpmPoints)
@@ -164,6 +172,10 @@ Partial Module frmGlobal
 
         foreColorDataInfo = Color.White
         backColorDataInfo = Color.Black
+
+        ONLINE_COLOR = Color.DarkGreen
+        OFFLINE_COLOR = Color.DarkGray
+        DISABLE_COLOR = Color.LightGray
 
         'init realTimeData
         ReDim realTimeData.digitalInput(6)
@@ -328,6 +340,46 @@ Partial Module frmGlobal
 
         'setup engineData
         ReDim engineData.basicModePassword(15)
+
+        'combo lists, in the order of the type values they show
+        loadControlArray = New String() {"MAP", "TPS"}
+        numberOfTachPulsesArray = New UInt16() {1, 2, 3, 4}
+        numberOfCylindersArray = New UInt16() {1, 2, 3, 4, 5, 6, 8}
+        mapSensorArray = New String() {"None", "User Defined", "1 ATM", "2 ATM", "3 ATM", "Yamaha 1", "Yamaha 2", "Kawasaki 1"}
+        tpsSensorArray = New String() {"None", "External"}
+        tempSensorArray = New String() {"None", "User Defined", "GM 1", "GM 2", "GM 3", "Honda 1", "Honda 2", "Yamaha 1", "Yamaha 2", "Kawasaki 1", "Kawasaki 2"}
+        triggerSensorTypeArray = New String() {"Two Wire", "Hall"}
+        syncSensorTypeArray = New String() {"Not Used", "Two Wire", "Hall", "Opposite"}
+        triggerWheelTypeArray = New String() {"2-0", "3-0", "4-0", "8-0", "12-0", "12-1", "18+1", "24-0", "24-1", "24-2", "24+1", "30-2", "32-2", "36-2", "60-0", "Merc", "Subaru", "36-1", "9-0", "21-3"}
+        syncPulsesArray = New String() {"1 Pulse", "Honda Y", "Subaru"}
+        injectionTypeArray = New String() {"None", "Semi Sequential", "Throttle Body", "Sequential", "Random Sequential"}
+        openTimeRangeArray = New String() {"4 ms", "8 ms", "12 ms", "16 ms"}
+        ignitionTypeArray = New String() {"None", "Distributor", "Wasted Spark", "Sequential"}
+        systemTemperatureTypeArray = New String() {myDegChar & "F", myDegChar & "C"}
+        systemPressureTypeArray = New String() {"psi", "kPa"}
+        lambdaDisplayTypeArray = New String() {"Lambda", "AFR"}
+        digitalInputTypeArray = New String() {"Off", "Cut Fuel", "Cut Ignition", "Cut Engine", "Secondary Rev Limit", "Idle Bump", "Secondary Tables", "Disable Lambda", "Shift Cut", "Traction Control", "Fixed Advance", "Close IAC", "Frequency"}
+        digitalOutputTypeArray = New String() {"Off", "Air Temp", "Coolant Temp", "RPM", "MAP", "TPS", "Fuel Pump", "Tach", "Info Light", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8", "User Temp 1", "User Temp 2", "Digital Input #1", "Digital Input #2", "Digital Input #3", "Digital Input #4", "Digital Input #5", "Digital Input #6", "Digital Input #7", "Always On", "Starter", "Coolant Light", "Fuel Light", "Engine Light"}
+        filterTypeArray = New String() {"None", "Low", "Medium", "High"}
+        analogInputTypeArray = New String() {"Off", "Fuel", "Ignition", "WB Sensor", "NB Sensor"}
+        baroChannelArray = New String() {"None", "MAP", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8"}
+        lambdaSensorTypeArray = New String() {"Wide Band", "Narrow Band"}
+        lambdaSensorChannelArray = New String() {"None", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8"}
+        pwmFrequencyArray = New Single() {30.5F, 61.0F, 122.1F, 244.1F, 488.3F, 976.6F}
+        engineTypeArray = New String() {"Even Fire", "Odd Fire"}
+        pwmTypeArray = New String() {"RPM", "TPS", "MAP", "Air Temp", "Coolant Temp", "Battery Volts", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8", "User Temp 1", "User Temp 2", "Frequency #1", "Frequency #2", "Frequency #3", "Frequency #4"}
+        iacModeTypeArray = New String() {"Auto", "Manual"}
+        iacOutputTypeArray = New String() {"Digital Output #1", "Digital Output #2", "Digital Output #3", "Digital Output #4", "Digital Output #5", "Digital Output #6", "Digital Output #7", "Digital Output #8", "Stepper", "Star"}
+        iacDirectionTypeArray = New String() {"Normal", "Reverse"}
+        userInputTypeArray = New String() {"Modify Fuel", "Modify Ignition"}
+        userInputChannelArray = New String() {"None", "TPS", "IAC Position", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8", "User Temp 1", "User Temp 2", "PWM Duty #1", "PWM Duty #2", "PWM Duty #3", "PWM Duty #4", "PWM Duty #5", "PWM Duty #6", "PWM Duty #7", "PWM Duty #8", "Frequency #1", "Frequency #2", "Frequency #3", "Frequency #4"}
+        tcFrequencyTypeArray = New String() {"Off", "Frequency #1", "Frequency #2", "Frequency #3", "Frequency #4"}
+        tcTypeArray = New String() {"Rate", "Slip"}
+        tcDesiredTypeArray = New String() {"RPM", "TPS", "MAP", "Driven Wheel", "Non Driven Wheel", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8"}
+        cylinderCompFuelTypeArray = New String() {"RPM", "TPS", "MAP"}
+        ReDim dataAcqStartConditionArray(17)
+        ethernetTimeOutArray = New String() {"500 ms", "1 sec", "2 sec", "3 sec", "4 sec", "5 sec"}
+        modelTypeArray = New String() {"Not Specified", "YFZ450", "KFX450", "LTR450"}
 
         engineData.systemTempType = 0
         engineData.systemPressureType = 0
@@ -960,6 +1012,19 @@ Partial Module frmGlobal
         engineData.dataAcqUpdateCountMax = 0
         engineData.dataAcqStartGreaterLess = 0
 
+        ReDim dataAcquisitionDirectory(128)
+        ReDim dataAcquisitionPage(255)
+        ReDim dataAcquisitionFileStart(128)
+        ReDim dataAcquisitionFileEnd(128)
+        ReDim dataAcquisitionAnalogName(7)
+        ReDim dataAcquisitionAnalogScale(7)
+        ReDim dataAcquisitionAnalogOffset(7)
+        ReDim dataAcquisitionFrequencyName(3)
+        ReDim dataAcquisitionFrequencyScale(3)
+        ReDim dataAcquisitionUserChannel(7)
+        ReDim dataAcquisitionUserType(7)
+        ReDim dataAcquisitionSaveList(UBound(engineData.dataAcqSaveList))
+        ReDim temperatureArray(255)
         For i As Integer = 0 To UBound(dataAcquisitionAnalogName)
             ' ReDim resizes each element's own buffer: names get 8 bytes, while scale and offset
             ' get 4, the size of a Single. The scale and offset arrays are indexed with the name
@@ -978,6 +1043,14 @@ Partial Module frmGlobal
 
         ' triggerDiagnosticsArrayCam is indexed with the crank array's bounds, so it must be at
         ' least as long.
+        ReDim triggerDiagnosticsTmpArray(9215)
+        ReDim triggerDiagnosticsArrayCrank(1151)
+        ReDim triggerDiagnosticsArrayCam(1151)
+        ReDim triggerDiagnosticsArrayInjector(1151)
+        ReDim triggerDiagnosticsArrayCoil(1151)
+        ReDim triggerDiagnosticsArrayStatus(1151)
+        ReDim triggerDiagnosticsArrayTooth(1151)
+        ReDim triggerDiagnosticArrayRpm(1151)
         For i As Integer = 0 To UBound(triggerDiagnosticsArrayCrank)
             triggerDiagnosticsArrayCrank(i) = 0
             triggerDiagnosticsArrayCam(i) = 0
@@ -991,6 +1064,7 @@ Partial Module frmGlobal
 
         'set the startup and ini directories
         startUpDirectory = My.Application.Info.DirectoryPath
+        helpFileExists = FileExists(System.IO.Path.Combine(startUpDirectory, HELP_FILE_NAME_CHM))
         ' Settings go in a subfolder of the user's roaming ApplicationData folder. GetFolderPath
         ' returns an empty string when that folder is unavailable, and the program folder is used
         ' instead. CreateDirectory also creates missing parent folders. If it throws, InitData
@@ -1008,10 +1082,13 @@ Partial Module frmGlobal
         End If
 
         'init the window positions
+        ReDim saveWindow(NUMBER_OF_WINDOWS)
         ResetWindowPositions()
 
         ' These are identity values: adding 0 or multiplying by 1 leaves a value unchanged.
         ' MultDivideFactor is indexed with AddSubFactor's bounds and must be at least as long.
+        ReDim AddSubFactor(255)
+        ReDim MultDivideFactor(255)
         For i As Integer = 0 To UBound(AddSubFactor)
             AddSubFactor(i) = 0.0F
             MultDivideFactor(i) = 1.0F
@@ -1019,12 +1096,16 @@ Partial Module frmGlobal
 
         'reset the 3D plot parameters
         frm3DFuelPlot.Visible = False
+        ReDim realTimePlotChannel(3)
+        ReDim realTimePlotMax(3)
+        ReDim realTimePlotMin(3)
         ResetRealTimePlot()
 
         'reset the editing parameters for the lambda and ignition factors table
         frmFuelFactorsIndex = 0
         frmIgnitionFactorsIndex = 0
 
+        versionString = versionMajor & "." & frmEthernet.padZeros(versionMinor, 2) & "." & frmEthernet.padZeros(versionBuild, 2)
         If (True) Then
             mainWindowLabel = "garraLio by Northwind Tuning  (Version: " & versionString & ")"
         Else
@@ -1035,6 +1116,9 @@ Partial Module frmGlobal
         setupWindowLabel = "Setup Engine"
 
         'init system colors
+        ReDim FuelArrayMarkerColor(3)
+        ReDim IgnitionArrayMarkerColor(3)
+        ReDim DesiredLambdaArrayMarkerColor(3)
         ResetSystemColors()
 
         'init the hardware id (so that the form defaults to diagnostic mode

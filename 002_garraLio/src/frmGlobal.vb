@@ -16,8 +16,7 @@ Partial Module frmGlobal
     Public Const versionBuild As Integer = 13
     Public Const versionBuildSub As Integer = 0
     ''' <summary>
-    ''' A module String field starts as Nothing. The version constants above are not combined into
-    ''' it here.
+    ''' Built from the version constants above by InitData.
     ''' </summary>
     Public versionString As String
 
@@ -31,11 +30,11 @@ Partial Module frmGlobal
 
     '============================================================
     '============================================================
-    Public CFG_FILE_NAME As Object
+    Public CFG_FILE_NAME As Object = "garraLio.cfg"
 
     ''' <summary>
     ''' Typed As Object, so the value is boxed when stored and converted at run time when used. It
-    ''' is Nothing until assigned.
+    ''' is given its value in the declaration.
     ''' </summary>
     Public fontSize8 As Object = 8.0F
     Public fontSize9 As Object = 9.0F
@@ -43,10 +42,9 @@ Partial Module frmGlobal
     Public fontSize12 As Object = 12.0F
 
     ''' <summary>
-    ''' As Object, like the font sizes above, so it is Nothing until assigned and converted late
-    ''' wherever it is used.
+    ''' As Object, like the font sizes above, so it is converted late wherever it is used.
     ''' </summary>
-    Public LabelToTextBoxOffset As Object 'standard x offset from a label to a text box
+    Public LabelToTextBoxOffset As Object = 3 'standard x offset from a label to a text box
 
     '============================================================
     'CONSTANTS
@@ -71,22 +69,22 @@ Partial Module frmGlobal
     Public tractionControlEnableFlag As Boolean
 
     'sizes for fuel and ignition tables
-    Public SMALL_TABLE_RPM_INDEX_MAX As Object   'number of rpm index in small fuel and ignition table
+    Public SMALL_TABLE_RPM_INDEX_MAX As Object = 12   'number of rpm index in small fuel and ignition table
     ''' <summary>
-    ''' The table size values are As Object, so they are Nothing until set. Any array or loop sized
-    ''' from them before then has no valid bound.
+    ''' The small table keeps every other rpm and load point of the full table (0 To 12 of 0 To
+    ''' 24 and 0 To 25), so the small-table bounds are 12.
     ''' </summary>
-    Public SMALL_TABLE_LOAD_INDEX_MAX As Object  'number arrayData.load compare index in small fuel and ignition table
+    Public SMALL_TABLE_LOAD_INDEX_MAX As Object = 12  'number arrayData.load compare index in small fuel and ignition table
 
-    Public RPM_INDEX_MAX As Object 'number of rpm index in fuel and ignition table
-    Public LOAD_INDEX_MAX As Object   'number arrayData.load compare index in fuel and ignition table
+    Public RPM_INDEX_MAX As Object = 24 'number of rpm index in fuel and ignition table
+    Public LOAD_INDEX_MAX As Object = 25   'number arrayData.load compare index in fuel and ignition table
 
     'current main array
     Public myArray() As Byte
 
 
-    Public myDegChar As Object
-    Public myOhmsChar As Object
+    Public myDegChar As Object = ChrW(&HB0)
+    Public myOhmsChar As Object = ChrW(&H3A9)
 
     'fuel and Ignition array data type
     '(calibration array data)
@@ -139,32 +137,32 @@ Partial Module frmGlobal
 
     'for the bits used to indicate the type of map used for
     'the load parameter (processor 2)
-    Public LOAD_TYPE_MAP As Object
+    Public LOAD_TYPE_MAP As Object = 0
     ''' <summary>
     ''' LOAD_TYPE_MAP and this value, like every As Object type value in this module, are variables
-    ''' rather than Const. They hold Nothing until assigned, can be reassigned at run time, and
+    ''' rather than Const. They are given their value in the declaration, can be reassigned at run time, and
     ''' comparisons with them are resolved late, at run time.
     ''' </summary>
-    Public LOAD_TYPE_TPS As Object
+    Public LOAD_TYPE_TPS As Object = 1
     'load control (psi/kpa/percent)
     Public loadControlArray() As String
 
     'V2
     'for the bits used to indicate reference frame
-    Public REFERENCE_FRAME_ERROR As Object
-    Public REFERENCE_FRAME_REVOLUTION As Object
-    Public REFERENCE_FRAME_CYCLE As Object
+    Public REFERENCE_FRAME_ERROR As Object = 0
+    Public REFERENCE_FRAME_REVOLUTION As Object = 1
+    Public REFERENCE_FRAME_CYCLE As Object = 2
 
     'for the bits used to indicate the type of map used for
     'the user defined input map (map_sensor_type)
-    Public MAP_SENSOR_TYPE_NONE As Object
-    Public MAP_SENSOR_TYPE_USER_DEFINED As Object
-    Public MAP_SENSOR_TYPE_1_ATM As Object
-    Public MAP_SENSOR_TYPE_2_ATM As Object
-    Public MAP_SENSOR_TYPE_3_ATM As Object
-    Public MAP_SENSOR_TYPE_YAMAHA_1 As Object
-    Public MAP_SENSOR_TYPE_YAHAHA_2 As Object
-    Public MAP_SENSOR_TYPE_KAWASAKI_1 As Object
+    Public MAP_SENSOR_TYPE_NONE As Object = 0
+    Public MAP_SENSOR_TYPE_USER_DEFINED As Object = 1
+    Public MAP_SENSOR_TYPE_1_ATM As Object = 2
+    Public MAP_SENSOR_TYPE_2_ATM As Object = 3
+    Public MAP_SENSOR_TYPE_3_ATM As Object = 4
+    Public MAP_SENSOR_TYPE_YAMAHA_1 As Object = 5
+    Public MAP_SENSOR_TYPE_YAHAHA_2 As Object = 6
+    Public MAP_SENSOR_TYPE_KAWASAKI_1 As Object = 7
     Public mapSensorArray() As String
 
     Public tpsSensorArray() As String
@@ -221,57 +219,57 @@ Partial Module frmGlobal
     Public Const USER_2_TEMP_SENSOR_ARRAY_NUMBER As Integer = 3
 
     'cylinder type (number of cylinders)
-    Public CYLINDER_TYPE_1 As Object
-    Public CYLINDER_TYPE_2 As Object
-    Public CYLINDER_TYPE_3 As Object
-    Public CYLINDER_TYPE_4 As Object
-    Public CYLINDER_TYPE_5 As Object
-    Public CYLINDER_TYPE_6 As Object
-    Public CYLINDER_TYPE_8 As Object
+    Public CYLINDER_TYPE_1 As Object = 0
+    Public CYLINDER_TYPE_2 As Object = 1
+    Public CYLINDER_TYPE_3 As Object = 2
+    Public CYLINDER_TYPE_4 As Object = 3
+    Public CYLINDER_TYPE_5 As Object = 4
+    Public CYLINDER_TYPE_6 As Object = 5
+    Public CYLINDER_TYPE_8 As Object = 6
 
     Public numberOfCylindersArray() As UInt16
 
-    Public CRANK_WHEEL_TYPE_2_0 As Object
-    Public CRANK_WHEEL_TYPE_3_0 As Object
-    Public CRANK_WHEEL_TYPE_4_0 As Object
-    Public CRANK_WHEEL_TYPE_8_0 As Object
-    Public CRANK_WHEEL_TYPE_12_0 As Object
-    Public CRANK_WHEEL_TYPE_12_1 As Object
-    Public CRANK_WHEEL_TYPE_18_PLUS_1 As Object
-    Public CRANK_WHEEL_TYPE_24_0 As Object
-    Public CRANK_WHEEL_TYPE_24_1 As Object
-    Public CRANK_WHEEL_TYPE_24_2 As Object
-    Public CRANK_WHEEL_TYPE_24_PLUS_1 As Object
-    Public CRANK_WHEEL_TYPE_30_2 As Object
-    Public CRANK_WHEEL_TYPE_32_2 As Object
-    Public CRANK_WHEEL_TYPE_36_2 As Object
-    Public CRANK_WHEEL_TYPE_60_0 As Object
-    Public CRANK_WHEEL_TYPE_MERC As Object
-    Public CRANK_WHEEL_TYPE_SUBARU As Object
-    Public CRANK_WHEEL_TYPE_36_1 As Object
-    Public CRANK_WHEEL_TYPE_9_0 As Object
-    Public CRANK_WHEEL_TYPE_21_3 As Object
+    Public CRANK_WHEEL_TYPE_2_0 As Object = 0
+    Public CRANK_WHEEL_TYPE_3_0 As Object = 1
+    Public CRANK_WHEEL_TYPE_4_0 As Object = 2
+    Public CRANK_WHEEL_TYPE_8_0 As Object = 3
+    Public CRANK_WHEEL_TYPE_12_0 As Object = 4
+    Public CRANK_WHEEL_TYPE_12_1 As Object = 5
+    Public CRANK_WHEEL_TYPE_18_PLUS_1 As Object = 6
+    Public CRANK_WHEEL_TYPE_24_0 As Object = 7
+    Public CRANK_WHEEL_TYPE_24_1 As Object = 8
+    Public CRANK_WHEEL_TYPE_24_2 As Object = 9
+    Public CRANK_WHEEL_TYPE_24_PLUS_1 As Object = 10
+    Public CRANK_WHEEL_TYPE_30_2 As Object = 11
+    Public CRANK_WHEEL_TYPE_32_2 As Object = 12
+    Public CRANK_WHEEL_TYPE_36_2 As Object = 13
+    Public CRANK_WHEEL_TYPE_60_0 As Object = 14
+    Public CRANK_WHEEL_TYPE_MERC As Object = 15
+    Public CRANK_WHEEL_TYPE_SUBARU As Object = 16
+    Public CRANK_WHEEL_TYPE_36_1 As Object = 17
+    Public CRANK_WHEEL_TYPE_9_0 As Object = 18
+    Public CRANK_WHEEL_TYPE_21_3 As Object = 19
     Public triggerWheelTypeArray() As String
 
-    Public CAM_WHEEL_TYPE_1 As Object
-    Public CAM_WHEEL_TYPE_HONDA_Y As Object
-    Public CAM_WHEEL_TYPE_SUBARU As Object
+    Public CAM_WHEEL_TYPE_1 As Object = 0
+    Public CAM_WHEEL_TYPE_HONDA_Y As Object = 1
+    Public CAM_WHEEL_TYPE_SUBARU As Object = 2
     Public syncPulsesArray() As String
 
     'fuel system type
-    Public FUEL_SYSTEM_TYPE_NONE As Object
-    Public FUEL_SYSTEM_TYPE_SEMI_SEQUENTIAL As Object
-    Public FUEL_SYSTEM_TYPE_THROTTLE_BODY As Object
-    Public FUEL_SYSTEM_TYPE_SEQUENTIAL As Object
-    Public FUEL_SYSTEM_TYPE_RANDOM_SEQUENTIAL As Object
+    Public FUEL_SYSTEM_TYPE_NONE As Object = 0
+    Public FUEL_SYSTEM_TYPE_SEMI_SEQUENTIAL As Object = 1
+    Public FUEL_SYSTEM_TYPE_THROTTLE_BODY As Object = 2
+    Public FUEL_SYSTEM_TYPE_SEQUENTIAL As Object = 3
+    Public FUEL_SYSTEM_TYPE_RANDOM_SEQUENTIAL As Object = 4
     Public injectionTypeArray() As String        'fuel system type is using injectors
     Public openTimeRangeArray() As String
 
     'ignition system type
-    Public IGNITION_SYSTEM_TYPE_NONE As Object
-    Public IGNITION_SYSTEM_TYPE_DISTRIBUTOR As Object
-    Public IGNITION_SYSTEM_TYPE_WASTED_SPARK As Object
-    Public IGNITION_SYSTEM_TYPE_SEQUENTIAL As Object
+    Public IGNITION_SYSTEM_TYPE_NONE As Object = 0
+    Public IGNITION_SYSTEM_TYPE_DISTRIBUTOR As Object = 1
+    Public IGNITION_SYSTEM_TYPE_WASTED_SPARK As Object = 2
+    Public IGNITION_SYSTEM_TYPE_SEQUENTIAL As Object = 3
     Public ignitionTypeArray() As String
 
     'temperature type
@@ -322,19 +320,19 @@ Partial Module frmGlobal
     Public Const LAMBDA_MAX_RPM As Integer = 22
 
     'digital input types
-    Public DIGITAL_INPUT_TYPE_OFF As Object
-    Public DIGITAL_INPUT_TYPE_CUT_FUEL As Object
-    Public DIGITAL_INPUT_TYPE_CUT_IGNITION As Object
-    Public DIGITAL_INPUT_TYPE_CUT_ENGINE As Object
-    Public DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE As Object
-    Public DIGITAL_INPUT_TYPE_IDLE_BUMP As Object
-    Public DIGITAL_INPUT_TYPE_SECONDARY_ARRAY As Object
-    Public DIGITAL_INPUT_TYPE_DISABLE_LAMBDA As Object
-    Public DIGITAL_INPUT_TYPE_SHIFT_CUT As Object
-    Public DIGITAL_INPUT_TYPE_TRACTION_CONTROL As Object
-    Public DIGITAL_INPUT_TYPE_FIXED_ADVANCE As Object
-    Public DIGITAL_INPUT_TYPE_CLOSE_IAC As Object
-    Public DIGITAL_INPUT_TYPE_FREQUENCY As Object
+    Public DIGITAL_INPUT_TYPE_OFF As Object = 0
+    Public DIGITAL_INPUT_TYPE_CUT_FUEL As Object = 1
+    Public DIGITAL_INPUT_TYPE_CUT_IGNITION As Object = 2
+    Public DIGITAL_INPUT_TYPE_CUT_ENGINE As Object = 3
+    Public DIGITAL_INPUT_TYPE_SECONDARY_REV_LIMIT_ENABLE As Object = 4
+    Public DIGITAL_INPUT_TYPE_IDLE_BUMP As Object = 5
+    Public DIGITAL_INPUT_TYPE_SECONDARY_ARRAY As Object = 6
+    Public DIGITAL_INPUT_TYPE_DISABLE_LAMBDA As Object = 7
+    Public DIGITAL_INPUT_TYPE_SHIFT_CUT As Object = 8
+    Public DIGITAL_INPUT_TYPE_TRACTION_CONTROL As Object = 9
+    Public DIGITAL_INPUT_TYPE_FIXED_ADVANCE As Object = 10
+    Public DIGITAL_INPUT_TYPE_CLOSE_IAC As Object = 11
+    Public DIGITAL_INPUT_TYPE_FREQUENCY As Object = 12
     Public digitalInputTypeArray() As String
 
 
@@ -412,137 +410,137 @@ Partial Module frmGlobal
 
     'digital output types
     Public digitalOutputTypeArray() As String
-    Public DIGITAL_OUTPUT_TYPE_OFF As Object
-    Public DIGITAL_OUTPUT_TYPE_AIR As Object
-    Public DIGITAL_OUTPUT_TYPE_WATER As Object
-    Public DIGITAL_OUTPUT_TYPE_RPM As Object
-    Public DIGITAL_OUTPUT_TYPE_MAP As Object
-    Public DIGITAL_OUTPUT_TYPE_TPS As Object
-    Public DIGITAL_OUTPUT_TYPE_FUEL_PUMP As Object
-    Public DIGITAL_OUTPUT_TYPE_TACH As Object
-    Public DIGITAL_OUTPUT_TYPE_INFO_LIGHT As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_1 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_2 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_3 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_4 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_5 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_6 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_7 As Object
-    Public DIGITAL_OUTPUT_TYPE_ANALOG_8 As Object
-    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_1 As Object
-    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_2 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_1 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_2 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_3 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_4 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_5 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_6 As Object
-    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_7 As Object
-    Public DIGITAL_OUTPUT_TYPE_ALWAYS_ON As Object
-    Public DIGITAL_OUTPUT_TYPE_STARTER As Object
-    Public DIGITAL_OUTPUT_TYPE_COOLANT_LIGHT As Object
-    Public DIGITAL_OUTPUT_TYPE_FUEL_LIGHT As Object
-    Public DIGITAL_OUTPUT_TYPE_ENGINE_LIGHT As Object
-    Public DIGITAL_OUTPUT_TYPE_STEPPER As Object
-    Public DIGITAL_OUTPUT_TYPE_IDLE_PWM As Object
-    Public DIGITAL_OUTPUT_TYPE_TABLE_PWM As Object
-    Public DIGITAL_OUTPUT_TYPE_NOT_USABLE As Object
-    Public DIGITAL_OUTPUT_TYPE_REVERSE_LIGHT As Object
-    Public DIGITAL_OUTPUT_TYPE_STAR As Object
+    Public DIGITAL_OUTPUT_TYPE_OFF As Object = 0
+    Public DIGITAL_OUTPUT_TYPE_AIR As Object = 1
+    Public DIGITAL_OUTPUT_TYPE_WATER As Object = 2
+    Public DIGITAL_OUTPUT_TYPE_RPM As Object = 3
+    Public DIGITAL_OUTPUT_TYPE_MAP As Object = 4
+    Public DIGITAL_OUTPUT_TYPE_TPS As Object = 5
+    Public DIGITAL_OUTPUT_TYPE_FUEL_PUMP As Object = 6
+    Public DIGITAL_OUTPUT_TYPE_TACH As Object = 7
+    Public DIGITAL_OUTPUT_TYPE_INFO_LIGHT As Object = 8
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_1 As Object = 9
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_2 As Object = 10
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_3 As Object = 11
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_4 As Object = 12
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_5 As Object = 13
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_6 As Object = 14
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_7 As Object = 15
+    Public DIGITAL_OUTPUT_TYPE_ANALOG_8 As Object = 16
+    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_1 As Object = 17
+    Public DIGITAL_OUTPUT_TYPE_USER_TEMP_2 As Object = 18
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_1 As Object = 19
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_2 As Object = 20
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_3 As Object = 21
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_4 As Object = 22
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_5 As Object = 23
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_6 As Object = 24
+    Public DIGITAL_OUTPUT_TYPE_DIGITAL_INPUT_7 As Object = 25
+    Public DIGITAL_OUTPUT_TYPE_ALWAYS_ON As Object = 26
+    Public DIGITAL_OUTPUT_TYPE_STARTER As Object = 27
+    Public DIGITAL_OUTPUT_TYPE_COOLANT_LIGHT As Object = 28
+    Public DIGITAL_OUTPUT_TYPE_FUEL_LIGHT As Object = 29
+    Public DIGITAL_OUTPUT_TYPE_ENGINE_LIGHT As Object = 30
+    Public DIGITAL_OUTPUT_TYPE_STEPPER As Object = 200
+    Public DIGITAL_OUTPUT_TYPE_IDLE_PWM As Object = 201
+    Public DIGITAL_OUTPUT_TYPE_TABLE_PWM As Object = 202
+    Public DIGITAL_OUTPUT_TYPE_NOT_USABLE As Object = 203
+    Public DIGITAL_OUTPUT_TYPE_REVERSE_LIGHT As Object = 204
+    Public DIGITAL_OUTPUT_TYPE_STAR As Object = 205
 
     'digital input types is the arrays above
 
-    Public DIGITAL_INPUT_TYPE_SPEED As Object
-    Public DIGITAL_INPUT_TYPE_STARTER As Object
-    Public DIGITAL_INPUT_TYPE_CLUTCH As Object
-    Public DIGITAL_INPUT_TYPE_NOT_USABLE As Object
+    Public DIGITAL_INPUT_TYPE_SPEED As Object = 200
+    Public DIGITAL_INPUT_TYPE_STARTER As Object = 201
+    Public DIGITAL_INPUT_TYPE_CLUTCH As Object = 202
+    Public DIGITAL_INPUT_TYPE_NOT_USABLE As Object = 203
     'analog input types
-    Public ANALOG_INPUT_TYPE_OFF As Object
-    Public ANALOG_INPUT_TYPE_FUEL As Object
-    Public ANALOG_INPUT_TYPE_IGNITION As Object
-    Public ANALOG_INPUT_TYPE_WB_SENSOR As Object
-    Public ANALOG_INPUT_TYPE_NB_SENSOR As Object
-    Public ANALOG_INPUT_TYPE_FUEL_SENDER As Object
-    Public ANALOG_INPUT_TYPE_TILT_SENSOR As Object
-    Public ANALOG_INPUT_TYPE_VOLTAGE As Object
+    Public ANALOG_INPUT_TYPE_OFF As Object = 0
+    Public ANALOG_INPUT_TYPE_FUEL As Object = 1
+    Public ANALOG_INPUT_TYPE_IGNITION As Object = 2
+    Public ANALOG_INPUT_TYPE_WB_SENSOR As Object = 3
+    Public ANALOG_INPUT_TYPE_NB_SENSOR As Object = 4
+    Public ANALOG_INPUT_TYPE_FUEL_SENDER As Object = 200
+    Public ANALOG_INPUT_TYPE_TILT_SENSOR As Object = 201
+    Public ANALOG_INPUT_TYPE_VOLTAGE As Object = 202
 
 
     'pulse width modulator types
     Public pwmTypeArray() As String
-    Public PWM_TYPE_RPM As Object
-    Public PWM_TYPE_TPS As Object
-    Public PWM_TYPE_MAP As Object
-    Public PWM_TYPE_AIR_TEMP As Object
-    Public PWM_TYPE_WATER_TEMP As Object
-    Public PWM_TYPE_BATTERY_VOLT As Object
-    Public PWM_TYPE_ANALOG_1 As Object
-    Public PWM_TYPE_ANALOG_2 As Object
-    Public PWM_TYPE_ANALOG_3 As Object
-    Public PWM_TYPE_ANALOG_4 As Object
-    Public PWM_TYPE_ANALOG_5 As Object
-    Public PWM_TYPE_ANALOG_6 As Object
-    Public PWM_TYPE_ANALOG_7 As Object
-    Public PWM_TYPE_ANALOG_8 As Object
-    Public PWM_TYPE_USER_1_TEMP As Object
-    Public PWM_TYPE_USER_2_TEMP As Object
-    Public PWM_TYPE_FREQ_1 As Object
-    Public PWM_TYPE_FREQ_2 As Object
-    Public PWM_TYPE_FREQ_3 As Object
-    Public PWM_TYPE_FREQ_4 As Object
+    Public PWM_TYPE_RPM As Object = 0
+    Public PWM_TYPE_TPS As Object = 1
+    Public PWM_TYPE_MAP As Object = 2
+    Public PWM_TYPE_AIR_TEMP As Object = 3
+    Public PWM_TYPE_WATER_TEMP As Object = 4
+    Public PWM_TYPE_BATTERY_VOLT As Object = 5
+    Public PWM_TYPE_ANALOG_1 As Object = 6
+    Public PWM_TYPE_ANALOG_2 As Object = 7
+    Public PWM_TYPE_ANALOG_3 As Object = 8
+    Public PWM_TYPE_ANALOG_4 As Object = 9
+    Public PWM_TYPE_ANALOG_5 As Object = 10
+    Public PWM_TYPE_ANALOG_6 As Object = 11
+    Public PWM_TYPE_ANALOG_7 As Object = 12
+    Public PWM_TYPE_ANALOG_8 As Object = 13
+    Public PWM_TYPE_USER_1_TEMP As Object = 14
+    Public PWM_TYPE_USER_2_TEMP As Object = 15
+    Public PWM_TYPE_FREQ_1 As Object = 16
+    Public PWM_TYPE_FREQ_2 As Object = 17
+    Public PWM_TYPE_FREQ_3 As Object = 18
+    Public PWM_TYPE_FREQ_4 As Object = 19
 
 
     'user channel types 
-    Public USER_CHANNEL_NONE As Object
-    Public USER_CHANNEL_TPS As Object
-    Public USER_CHANNEL_IAC_POSITION As Object
-    Public USER_CHANNEL_ANALOG_1 As Object
-    Public USER_CHANNEL_ANALOG_2 As Object
-    Public USER_CHANNEL_ANALOG_3 As Object
-    Public USER_CHANNEL_ANALOG_4 As Object
-    Public USER_CHANNEL_ANALOG_5 As Object
-    Public USER_CHANNEL_ANALOG_6 As Object
-    Public USER_CHANNEL_ANALOG_7 As Object
-    Public USER_CHANNEL_ANALOG_8 As Object
-    Public USER_CHANNEL_USER_TEMP_1 As Object
-    Public USER_CHANNEL_USER_TEMP_2 As Object
-    Public USER_CHANNEL_PWM_DUTY_1 As Object
-    Public USER_CHANNEL_PWM_DUTY_2 As Object
-    Public USER_CHANNEL_PWM_DUTY_3 As Object
-    Public USER_CHANNEL_PWM_DUTY_4 As Object
-    Public USER_CHANNEL_PWM_DUTY_5 As Object
-    Public USER_CHANNEL_PWM_DUTY_6 As Object
-    Public USER_CHANNEL_PWM_DUTY_7 As Object
-    Public USER_CHANNEL_PWM_DUTY_8 As Object
-    Public USER_CHANNEL_FREQUENCY_1 As Object
-    Public USER_CHANNEL_FREQUENCY_2 As Object
-    Public USER_CHANNEL_FREQUENCY_3 As Object
-    Public USER_CHANNEL_FREQUENCY_4 As Object
+    Public USER_CHANNEL_NONE As Object = 0
+    Public USER_CHANNEL_TPS As Object = 1
+    Public USER_CHANNEL_IAC_POSITION As Object = 2
+    Public USER_CHANNEL_ANALOG_1 As Object = 3
+    Public USER_CHANNEL_ANALOG_2 As Object = 4
+    Public USER_CHANNEL_ANALOG_3 As Object = 5
+    Public USER_CHANNEL_ANALOG_4 As Object = 6
+    Public USER_CHANNEL_ANALOG_5 As Object = 7
+    Public USER_CHANNEL_ANALOG_6 As Object = 8
+    Public USER_CHANNEL_ANALOG_7 As Object = 9
+    Public USER_CHANNEL_ANALOG_8 As Object = 10
+    Public USER_CHANNEL_USER_TEMP_1 As Object = 11
+    Public USER_CHANNEL_USER_TEMP_2 As Object = 12
+    Public USER_CHANNEL_PWM_DUTY_1 As Object = 13
+    Public USER_CHANNEL_PWM_DUTY_2 As Object = 14
+    Public USER_CHANNEL_PWM_DUTY_3 As Object = 15
+    Public USER_CHANNEL_PWM_DUTY_4 As Object = 16
+    Public USER_CHANNEL_PWM_DUTY_5 As Object = 17
+    Public USER_CHANNEL_PWM_DUTY_6 As Object = 18
+    Public USER_CHANNEL_PWM_DUTY_7 As Object = 19
+    Public USER_CHANNEL_PWM_DUTY_8 As Object = 20
+    Public USER_CHANNEL_FREQUENCY_1 As Object = 21
+    Public USER_CHANNEL_FREQUENCY_2 As Object = 22
+    Public USER_CHANNEL_FREQUENCY_3 As Object = 23
+    Public USER_CHANNEL_FREQUENCY_4 As Object = 24
 
     'idle air control (iac) pwm arrays
-    Public IAC_TYPE_PWM_0 As Object
-    Public IAC_TYPE_PWM_1 As Object
-    Public IAC_TYPE_PWM_2 As Object
-    Public IAC_TYPE_PWM_3 As Object
-    Public IAC_TYPE_PWM_4 As Object
-    Public IAC_TYPE_PWM_5 As Object
-    Public IAC_TYPE_PWM_6 As Object
-    Public IAC_TYPE_PWM_7 As Object
-    Public IAC_TYPE_STEPPER As Object
-    Public IAC_TYPE_STAR As Object
+    Public IAC_TYPE_PWM_0 As Object = 0
+    Public IAC_TYPE_PWM_1 As Object = 1
+    Public IAC_TYPE_PWM_2 As Object = 2
+    Public IAC_TYPE_PWM_3 As Object = 3
+    Public IAC_TYPE_PWM_4 As Object = 4
+    Public IAC_TYPE_PWM_5 As Object = 5
+    Public IAC_TYPE_PWM_6 As Object = 6
+    Public IAC_TYPE_PWM_7 As Object = 7
+    Public IAC_TYPE_STEPPER As Object = 8
+    Public IAC_TYPE_STAR As Object = 9
 
     'iac dynamic control strategy model
-    Public IAC_MODE_AUTO As Object
-    Public IAC_MODE_MANUAL As Object
+    Public IAC_MODE_AUTO As Object = 0
+    Public IAC_MODE_MANUAL As Object = 1
     Public iacModeTypeArray() As String
 
     'iac manual control direction command
-    Public IAC_SPEED_INCREASE As Object
-    Public IAC_SPEED_DECREASE As Object
+    Public IAC_SPEED_INCREASE As Object = 0
+    Public IAC_SPEED_DECREASE As Object = 1
     Public iacOutputTypeArray() As String
     Public iacDirectionTypeArray() As String
 
-    Public USER_TYPE_MODIFY_FUEL As Object
-    Public USER_TYPE_MODIFY_IGNITION As Object
+    Public USER_TYPE_MODIFY_FUEL As Object = 0
+    Public USER_TYPE_MODIFY_IGNITION As Object = 1
     Public userInputTypeArray() As String
 
     Public userInputChannelArray() As String
@@ -643,37 +641,37 @@ Partial Module frmGlobal
     Public tcFrequencyTypeArray() As String
 
     'traction control type
-    Public TC_CHANNEL_OFF As Object
-    Public TC_CHANNEL_1 As Object
-    Public TC_CHANNEL_2 As Object
-    Public TC_CHANNEL_3 As Object
-    Public TC_CHANNEL_4 As Object
+    Public TC_CHANNEL_OFF As Object = 0
+    Public TC_CHANNEL_1 As Object = 1
+    Public TC_CHANNEL_2 As Object = 2
+    Public TC_CHANNEL_3 As Object = 3
+    Public TC_CHANNEL_4 As Object = 4
 
     Public tcTypeArray() As String
-    Public TC_TYPE_RATE As Object
-    Public TC_TYPE_SLIP As Object
+    Public TC_TYPE_RATE As Object = 0
+    Public TC_TYPE_SLIP As Object = 1
 
     'traction control desired type
     Public tcDesiredTypeArray() As String
-    Public TC_DESIRED_TYPE_RPM As Object
-    Public TC_DESIRED_TYPE_TPS As Object
-    Public TC_DESIRED_TYPE_MAP As Object
-    Public TC_DESIRED_TYPE_DRIVEN_WHEEL As Object
-    Public TC_DESIRED_TYPE_NON_DRIVEN_WHEEL As Object
-    Public TC_DESIRED_TYPE_ANALOG_1 As Object
-    Public TC_DESIRED_TYPE_ANALOG_2 As Object
-    Public TC_DESIRED_TYPE_ANALOG_3 As Object
-    Public TC_DESIRED_TYPE_ANALOG_4 As Object
-    Public TC_DESIRED_TYPE_ANALOG_5 As Object
-    Public TC_DESIRED_TYPE_ANALOG_6 As Object
-    Public TC_DESIRED_TYPE_ANALOG_7 As Object
-    Public TC_DESIRED_TYPE_ANALOG_8 As Object
+    Public TC_DESIRED_TYPE_RPM As Object = 0
+    Public TC_DESIRED_TYPE_TPS As Object = 1
+    Public TC_DESIRED_TYPE_MAP As Object = 2
+    Public TC_DESIRED_TYPE_DRIVEN_WHEEL As Object = 3
+    Public TC_DESIRED_TYPE_NON_DRIVEN_WHEEL As Object = 4
+    Public TC_DESIRED_TYPE_ANALOG_1 As Object = 5
+    Public TC_DESIRED_TYPE_ANALOG_2 As Object = 6
+    Public TC_DESIRED_TYPE_ANALOG_3 As Object = 7
+    Public TC_DESIRED_TYPE_ANALOG_4 As Object = 8
+    Public TC_DESIRED_TYPE_ANALOG_5 As Object = 9
+    Public TC_DESIRED_TYPE_ANALOG_6 As Object = 10
+    Public TC_DESIRED_TYPE_ANALOG_7 As Object = 11
+    Public TC_DESIRED_TYPE_ANALOG_8 As Object = 12
 
     'individual cylinder compensation
     'cylinder comp type
-    Public CYLINDER_COMP_FUEL_TYPE_RPM As Object
-    Public CYLINDER_COMP_FUEL_TYPE_TPS As Object
-    Public CYLINDER_COMP_FUEL_TYPE_MAP As Object
+    Public CYLINDER_COMP_FUEL_TYPE_RPM As Object = 0
+    Public CYLINDER_COMP_FUEL_TYPE_TPS As Object = 1
+    Public CYLINDER_COMP_FUEL_TYPE_MAP As Object = 2
     Public cylinderCompFuelTypeArray() As String
 
     ' data acquisition start condtion array
@@ -681,24 +679,24 @@ Partial Module frmGlobal
 
     'DATA_ACQ_START_CONDITION_ARRAY
 
-    Public DATA_ACQ_START_CONDITION_NOTHING As Object
-    Public DATA_ACQ_START_CONDITION_RPM As Object
-    Public DATA_ACQ_START_CONDITION_TPS As Object
-    Public DATA_ACQ_START_CONDITION_MAP As Object
-    Public DATA_ACQ_START_CONDITION_AIR As Object
-    Public DATA_ACQ_START_CONDITION_WATER As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_1 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_2 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_3 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_4 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_5 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_6 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_7 As Object
-    Public DATA_ACQ_START_CONDITION_ANALOG_8 As Object
-    Public DATA_ACQ_START_CONDITION_FREQ_1 As Object
-    Public DATA_ACQ_START_CONDITION_FREQ_2 As Object
-    Public DATA_ACQ_START_CONDITION_FREQ_3 As Object
-    Public DATA_ACQ_START_CONDITION_FREQ_4 As Object
+    Public DATA_ACQ_START_CONDITION_NOTHING As Object = 0
+    Public DATA_ACQ_START_CONDITION_RPM As Object = 1
+    Public DATA_ACQ_START_CONDITION_TPS As Object = 2
+    Public DATA_ACQ_START_CONDITION_MAP As Object = 3
+    Public DATA_ACQ_START_CONDITION_AIR As Object = 4
+    Public DATA_ACQ_START_CONDITION_WATER As Object = 5
+    Public DATA_ACQ_START_CONDITION_ANALOG_1 As Object = 6
+    Public DATA_ACQ_START_CONDITION_ANALOG_2 As Object = 7
+    Public DATA_ACQ_START_CONDITION_ANALOG_3 As Object = 8
+    Public DATA_ACQ_START_CONDITION_ANALOG_4 As Object = 9
+    Public DATA_ACQ_START_CONDITION_ANALOG_5 As Object = 10
+    Public DATA_ACQ_START_CONDITION_ANALOG_6 As Object = 11
+    Public DATA_ACQ_START_CONDITION_ANALOG_7 As Object = 12
+    Public DATA_ACQ_START_CONDITION_ANALOG_8 As Object = 13
+    Public DATA_ACQ_START_CONDITION_FREQ_1 As Object = 14
+    Public DATA_ACQ_START_CONDITION_FREQ_2 As Object = 15
+    Public DATA_ACQ_START_CONDITION_FREQ_3 As Object = 16
+    Public DATA_ACQ_START_CONDITION_FREQ_4 As Object = 17
 
     'ethernet timeout
     Public ethernetTimeOutArray() As String
@@ -1079,8 +1077,8 @@ Partial Module frmGlobal
     Public Const LAMBDA_CONTROL_RPM_RANGE_BIT As Integer = &H8
 
     'p2 clipped bits
-    Public OTHER_OPEN_TIME_CLIP_BIT As Object
-    Public OTHER_CHARGE_TIME_CLIP_BIT As Object
+    Public OTHER_OPEN_TIME_CLIP_BIT As Object = &H10
+    Public OTHER_CHARGE_TIME_CLIP_BIT As Object = &H20
 
 
     'used as a counter to check & modify on the frame missed loss
