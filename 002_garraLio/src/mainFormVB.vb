@@ -51,7 +51,17 @@ Partial Public Class frmMain
         setupMenus()
         myHelp = New MyHelpProvider
         myHelp.HelpNamespace = System.IO.Path.Combine(startUpDirectory, HELP_FILE_NAME_CHM)
+        Show()
+        ecuOnline = FindEcu(True)
+        If ecuOnline Then
+            SetupAllWindows()
+        End If
         Timer1.Enabled = True
+    End Sub
+
+    ' Child windows only hide while overrideDisposeFlag is set, which would cancel this close too.
+    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        overrideDisposeFlag = False
     End Sub
 
 #Region "menu Handlers"
