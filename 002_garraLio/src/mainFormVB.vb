@@ -20,11 +20,22 @@ Partial Public Class frmMain
         InitializeComponent()
     End Sub
 
-    ''' <summary>
-    ''' The start: the 3D plots exist before InitData, which hides the fuel plot; the other windows
-    ''' read the data that InitData makes.
-    ''' </summary>
+    ' The start: the data and windows, then the search for the unit and the live polling.
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        SetupProgram()
+        Show()
+        ecuOnline = FindEcu(True)
+        If ecuOnline Then
+            SetupAllWindows()
+        End If
+        Timer1.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' The 3D plots exist before InitData, which hides the fuel plot; the other windows read the
+    ''' data that InitData makes.
+    ''' </summary>
+    Friend Sub SetupProgram()
         frm3DFuelPlot = New frm3dPlot(FUEL_TYPE)
         frm3DIgnitionPlot = New frm3dPlot(IGNITION_TYPE)
         frm3DLambdaDesired = New frm3dPlot(LAMBDA_DESIRED_TYPE)
@@ -51,12 +62,6 @@ Partial Public Class frmMain
         setupMenus()
         myHelp = New MyHelpProvider
         myHelp.HelpNamespace = System.IO.Path.Combine(startUpDirectory, HELP_FILE_NAME_CHM)
-        Show()
-        ecuOnline = FindEcu(True)
-        If ecuOnline Then
-            SetupAllWindows()
-        End If
-        Timer1.Enabled = True
     End Sub
 
     ' Child windows only hide while overrideDisposeFlag is set, which would cancel this close too.

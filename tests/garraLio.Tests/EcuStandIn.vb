@@ -1,6 +1,6 @@
 ''' <summary>
-''' Starts the ECU stand-in (stubs/ecu) on the port that the tests' settings name, and the
-''' program's globals, once for every test class that shares it.
+''' Points the program's settings at the ECU stand-in (stubs/ecu) on this machine, starts it, and
+''' sets the program up as its start does, once for every test class that shares it.
 ''' </summary>
 Public Class EcuStandIn
     Implements IDisposable
@@ -8,6 +8,9 @@ Public Class EcuStandIn
     Private ReadOnly standIn As Process
 
     Public Sub New()
+        garraLio.My.MySettings.Default("EcuDirectAddress") = "127.0.0.1"
+        garraLio.My.MySettings.Default("EcuNetworkAddress") = "127.0.0.1"
+        garraLio.My.MySettings.Default("EcuPort") = 47100
         Dim root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
         Dim exe As String = Path.Combine(root, "stubs", "ecu", "bin", "Debug", "net48", "ecu.exe")
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & garraLio.My.Settings.EcuPort)
@@ -17,7 +20,7 @@ Public Class EcuStandIn
         AddHandler standIn.OutputDataReceived, Sub(s, e) Return
         standIn.BeginOutputReadLine()
         Threading.Thread.Sleep(1500)
-        frmGlobal.InitData()
+        garraLio.My.MyProject.Forms.frmMain.SetupProgram()
     End Sub
 
     ' Searches directly for the unit and loads everything from it.
