@@ -66,7 +66,7 @@ Partial Public Class frmMain
                 For j = 0 To UBound(frmGlobal.arrayData.fuel.cal, 2)
                     outputFile.Write(", " & frmGlobal.arrayData.loadLabels(j))
                     For i = 0 To UBound(frmGlobal.arrayData.fuel.cal, 1)
-                        outputFile.Write(", " & frmGlobal.arrayData.fuel.cal(i, j).ToString("F2"))
+                        outputFile.Write(", " & frmGlobal.EcuUnitsToFuelTime(frmGlobal.arrayData.fuel.raw(i, j)).ToString("F2"))
                     Next i
 
                     outputFile.WriteLine("")
@@ -102,7 +102,7 @@ Partial Public Class frmMain
                 For j = 0 To UBound(frmGlobal.arrayData.ignition.cal, 2)
                     outputFile.Write(", " & frmGlobal.arrayData.loadLabels(j))
                     For i = 0 To UBound(frmGlobal.arrayData.ignition.cal, 1)
-                        outputFile.Write(", " & frmGlobal.arrayData.ignition.cal(i, j).ToString("F1"))
+                        outputFile.Write(", " & frmGlobal.EcuUnitsToIgnitionAngle(frmGlobal.arrayData.ignition.raw(i, j)).ToString("F1"))
                     Next i
 
                     outputFile.WriteLine("")
@@ -136,7 +136,7 @@ Partial Public Class frmMain
                 For j = 0 To UBound(frmGlobal.arrayData.desiredLambda.cal, 2)
                     outputFile.Write(", " & frmGlobal.arrayData.loadLabels(j))
                     For i = 0 To UBound(frmGlobal.arrayData.desiredLambda.cal, 1)
-                        outputFile.Write(", " & frmGlobal.arrayData.desiredLambda.cal(i, j).ToString("F2"))
+                        outputFile.Write(", " & frmGlobal.EcuUnitsToLambdaByte(frmGlobal.arrayData.desiredLambda.raw(i, j)).ToString("F2"))
                     Next i
 
                     outputFile.WriteLine("")
@@ -153,7 +153,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Export CSV file for fuel
     ' ---------------------------------------------------------------------------------------
-    Private Sub ExportFuelMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ExportFuelMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExportFuelMenu.Click
         Dim SaveFileDialog1 As New SaveFileDialog()
 
         SaveFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
@@ -171,7 +171,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Export CSV file for ignition
     ' ---------------------------------------------------------------------------------------
-    Private Sub ExportIgnitionMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ExportIgnitionMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExportIgnitionMenu.Click
 
         Dim SaveFileDialog1 As New SaveFileDialog()
 
@@ -189,7 +189,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Export CSV file for desired lambda
     ' ---------------------------------------------------------------------------------------
-    Private Sub ExportDesiredLambdaMenu_Click(sender As Object, e As EventArgs)
+    Private Sub ExportDesiredLambdaMenu_Click(sender As Object, e As EventArgs) Handles ExportDesiredLambdaMenu.Click
         Dim SaveFileDialog1 As New SaveFileDialog()
 
         SaveFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
@@ -206,7 +206,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Import data from CSV file for FUEL
     ' ---------------------------------------------------------------------------------------
-    Private Sub ImportFuelMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImportFuelMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportFuelMenu.Click
         Dim OpenFileDialog1 As New OpenFileDialog()
 
         OpenFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
@@ -222,7 +222,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Import data from CSV file for IGNITION
     ' ---------------------------------------------------------------------------------------
-    Private Sub ImportIgnitionMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImportIgnitionMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportIgnitionMenu.Click
         Dim OpenFileDialog1 As New OpenFileDialog()
 
         OpenFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
@@ -238,7 +238,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Import data from CSV file for DESIRED LAMBDA
     ' ---------------------------------------------------------------------------------------
-    Private Sub ImportDesiredLambdaMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImportDesiredLambdaMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportDesiredLambdaMenu.Click
         Dim OpenFileDialog1 As New OpenFileDialog()
 
         OpenFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
@@ -444,7 +444,7 @@ Partial Public Class frmMain
                     Case 3
                         For i = 0 To maxLoadIndex
                             For j = 0 To maxRpmIndex
-                                dataArrayRaw(i, j) = frmGlobal.LambdaToEcuUnits(dataArray(i, j), False)
+                                dataArrayRaw(i, j) = frmGlobal.LambdaByteToEcuUnits(dataArray(i, j))
                             Next j
                         Next i
 
@@ -589,6 +589,10 @@ Partial Public Class frmMain
 
                     If fileType = 1 Then
                         retVal = frmEthernet.WriteFuelArray(0, UBound(frmGlobal.arrayData.fuel.raw, 2), 0, UBound(frmGlobal.arrayData.fuel.raw, 1))
+                    End If
+
+                    If fileType = 3 Then
+                        retVal = frmEthernet.WriteDesiredLambdaArray(0, UBound(frmGlobal.arrayData.desiredLambda.raw, 2), 0, UBound(frmGlobal.arrayData.desiredLambda.raw, 1))
                     End If
 
                     If retVal Then

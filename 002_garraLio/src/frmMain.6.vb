@@ -559,8 +559,131 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    ' PLACEHOLDER (file issue): converts an old file's curve block; selector 0 to 3.
+    ''' <summary>
+    ''' Version 1 files keep the four temperature curves as one-dimensional runs the length of
+    ''' batteryFuelCompArray. Selector 0 to 3 names the comp table that replaces each run (air fuel,
+    ''' water fuel, air ignition, water ignition, as the Comp menus open them). The run is spread
+    ''' evenly across the table's temperature columns and every load row gets the same values.
+    ''' </summary>
     Private Sub fixArray(ByVal data() As Short, ByVal selector As Integer)
+        Dim last As Integer = UBound(engineData.batteryFuelCompArray)
+        Dim cols As Integer = UBound(engineData.comp(selector).array, 2)
+        For col As Integer = 0 To cols
+            For row As Integer = 0 To UBound(engineData.comp(selector).array, 1)
+                engineData.comp(selector).array(row, col) = data(CInt(col * last / cols))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Reads a file written by SaveDataToFile: a 50-character header naming the file version, the
+    ''' 0x1A byte, the major and minor version bytes and the 0xAA start marker. The major version
+    ''' picks the reader and the minor one is its versionFlag. A header that does not name the
+    ''' version its bytes carry, or a version with no reader, is refused before anything is read.
+    ''' </summary>
+    Function OpenDataFile(ByVal fileName As String, ByVal index As Integer) As Boolean
+        Dim status As Boolean = False
+        Try
+            Using bReader As New BinaryReader(File.OpenRead(fileName))
+                Dim header As String = System.Text.Encoding.ASCII.GetString(bReader.ReadBytes(50))
+                Dim eof As Byte = bReader.ReadByte()
+                Dim major As Byte = bReader.ReadByte()
+                Dim minor As Byte = bReader.ReadByte()
+                If eof <> &H1A Or bReader.ReadByte() <> &HAA Or Not header.StartsWith("Zentrix Motorworks Labs File (V" & major & "." & minor & ")") Then
+                    myMsgBox("Not a calibration file:" & vbCrLf & Path.GetFileName(fileName), myMsgBoxType.Critical)
+                    Return False
+                End If
+                Select Case major
+                    Case 1
+                        status = ReadData_V_1(bReader, index, minor)
+                    Case 2
+                        status = ReadData_V_2(bReader, index, minor)
+                    Case 3
+                        status = ReadData_V_3(bReader, index, minor)
+                    Case Else
+                        myMsgBox("Unknown file version: " & major & "." & minor, myMsgBoxType.Critical)
+                End Select
+            End Using
+        Catch
+            myMsgBox("Not a calibration file:" & vbCrLf & Path.GetFileName(fileName), myMsgBoxType.Critical)
+        End Try
+        Return status
+    End Function
+
+    ''' <summary>
+    ''' File > Open (index 0) and Open Fuel / Ignition / Desired Lambda Table (1, 2, 3). After a
+    ''' load the windows are set up again and, while online, the loaded data can be sent to the ECU
+    ''' the way ImportDataFromCsvFile offers it.
+    ''' </summary>
+    Private Sub OpenFile(ByVal index As Integer)
+        Dim OpenFileDialog1 As New OpenFileDialog()
+
+        OpenFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
+        OpenFileDialog1.Filter = "PED Files (*.ped)|*.ped|All Files (*.*)|*.*"
+
+        If OpenFileDialog1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+            Dim fileName As String = OpenFileDialog1.FileName
+            frmGlobal.startUpDirectory = Path.GetDirectoryName(fileName)
+            If Not OpenDataFile(fileName, index) Then Exit Sub
+            If index = 0 Then currentSaveFilename = fileName
+            If frmGlobal.ecuOnline Then
+                If myMsgBox("Send Data to ECU?", myMsgBoxType.YesNo) = myMsgBoxAnswer.Yes Then
+                    SendDataToECU(index)
+                    frmGlobal.ecuOnline = FindEcu(False)
+                Else
+                    frmGlobal.ecuOnline = False
+                End If
+            End If
+            SetupAllWindows()
+            UpdateOpenWindows()
+            UpdateStatusBar()
+        End If
+    End Sub
+
+    Private Sub OpenToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenToolStripMenuItem.Click, OpenToolStripButton.Click
+        OpenFile(0)
+    End Sub
+
+    Private Sub OpenFuelMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenFuelMenu.Click
+        OpenFile(1)
+    End Sub
+
+    Private Sub OpenIgnitionMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenIgnitionMenu.Click
+        OpenFile(2)
+    End Sub
+
+    Private Sub OpenDesiredLambdaMenu_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenDesiredLambdaMenu.Click
+        OpenFile(3)
+    End Sub
+
+    ''' <summary>
+    ''' Save writes to the current file; with none yet it asks for a name like Save As.
+    ''' </summary>
+    Private Sub SaveToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SaveToolStripMenuItem.Click, SaveToolStripButton.Click
+        If Path.GetFileName(currentSaveFilename) = "" Then
+            SaveAsToolStripMenuItem_Click(sender, e)
+        Else
+            SaveDataToFile(currentSaveFilename)
+        End If
+    End Sub
+
+    Private Sub SaveAsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SaveAsToolStripMenuItem.Click
+        Dim SaveFileDialog1 As New SaveFileDialog()
+
+        SaveFileDialog1.InitialDirectory = frmGlobal.startUpDirectory
+        SaveFileDialog1.Filter = "PED Files (*.ped)|*.ped|All Files (*.*)|*.*"
+        SaveFileDialog1.AddExtension = True
+
+        If SaveFileDialog1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
+            currentSaveFilename = SaveFileDialog1.FileName
+            frmGlobal.startUpDirectory = Path.GetDirectoryName(currentSaveFilename)
+            SaveDataToFile(currentSaveFilename)
+            UpdateStatusBar()
+        End If
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem.Click
+        Me.Close()
     End Sub
 #End Region
 End Class

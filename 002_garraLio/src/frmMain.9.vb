@@ -13,7 +13,7 @@ Partial Public Class frmMain
     ''' so the order of the writes and the declared type of each field define the format. Any reader
     ''' must follow this sequence byte for byte.
     ''' </summary>
-    Private Sub SaveDataToFile(ByVal FileName As String)
+    Friend Sub SaveDataToFile(ByVal FileName As String)
 
         Dim fi As New FileInfo(FileName)
 
@@ -21,7 +21,7 @@ Partial Public Class frmMain
 
             ' The Using block disposes the writer and closes the file stream even when a write
             ' throws. Bytes written before the failure stay in the file.
-            Using bw As BinaryWriter = New BinaryWriter(fi.OpenWrite)
+            Using bw As BinaryWriter = New BinaryWriter(fi.Create)
 
                 Dim i As Integer
                 Dim j As Integer
