@@ -318,7 +318,7 @@ Public Class frmLambdaArray
                     ' For example, a cal of 10.0 with a raw 25 becomes 10.0 * 105 / 100 = 10.5.
                     ' The loops are inclusive, so they cover all rpmPoints + 1 by loadPoints + 1
                     ' cells.
-                    arrayData.fuel.cal(rpm, load) = CType(arrayData.fuel.cal(rpm, load) * CType((1000.0 + (arrayData.lambdaCorrectionArray(rpm, load) * 2.0)) / 10, Double) / 100, Single)
+                    arrayData.fuel.cal(rpm, load) = CType(EcuUnitsToFuelTime(arrayData.fuel.raw(rpm, load)) * CType((1000.0 + (arrayData.lambdaCorrectionArray(rpm, load) * 2.0)) / 10, Double) / 100, Single)
                     arrayData.fuel.raw(rpm, load) = FuelTimeToEcuUnits(arrayData.fuel.cal(rpm, load))                  'Convert calibration units to raw units
                 Next rpm
             Next load
