@@ -12,7 +12,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Export CSV menu function. Exports all calibration tables
     ' ---------------------------------------------------------------------------------------
-    Private Sub ExportDataToCsvFile(ByVal fileName As String, ByVal fileType As Byte)
+    Friend Sub ExportDataToCsvFile(ByVal fileName As String, ByVal fileType As Byte)
 
         Dim i As Integer
         Dim j As Integer
@@ -254,7 +254,7 @@ Partial Public Class frmMain
     ' ---------------------------------------------------------------------------------------
     ' Import data from CSV file
     ' ---------------------------------------------------------------------------------------
-    Private Sub ImportDataFromCsvFile(ByVal fileName As String, ByVal fileType As Byte)
+    Friend Sub ImportDataFromCsvFile(ByVal fileName As String, ByVal fileType As Byte)
 
         Dim maxLoadIndex As Integer
         Dim maxRpmIndex As Integer

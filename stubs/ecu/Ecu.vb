@@ -428,6 +428,7 @@ Module EcuStandIn
                 mem("04")(4 + i * 25 + j) = CByte(40 + 6 * i)                           ' fuel
                 mem("05")(4 + i * 25 + j) = CByte(40 + 2 * (10 + 0.8 * j - 0.3 * i))    ' ignition
                 mem("06")(4 + i * 25 + j) = 100                                          ' lambda 1.00
+                mem("0F")(4 + i * 25 + j) = CByte((j - i + 256) Mod 256)                 ' learned long term factors, -5% to +4.8%
             Next
         Next
         For n = 0 To 5 : Array.Copy(mem(Hex2(4 + n Mod 3)), mem("12" & n), 654) : Next

@@ -1,0 +1,133 @@
+''' <summary>
+''' The fuel, ignition and target lambda tables through frmMain and its windows, against the ECU
+''' stand-in: toolbar maths on a selected block, the 3D plot that follows it, CSV export and import,
+''' and the long term factor window. Needs a display (Xvfb); a timer answers each message box
+''' (Yes, or Direct when it asks how to search for the ECU) and keeps its text.
+''' </summary>
+<Collection("ecu")>
+Public Class TablesTests
+    Implements IDisposable
+
+    Private ReadOnly ecu As EcuStandIn
+    Private ReadOnly main As frmMain = garraLio.My.MyProject.Forms.frmMain
+    Private ReadOnly answer As New Timer With {.Interval = 50}
+    Private ReadOnly messages As New List(Of String)
+    Private ReadOnly csv As String = Path.Combine(Path.GetTempPath(), "garraLioTable.csv")
+
+    Public Sub New(ByVal ecu As EcuStandIn)
+        Me.ecu = ecu
+        If Not main.Visible Then main.Show()
+        AddHandler answer.Tick, Sub()
+                                    For Each f In Application.OpenForms.OfType(Of frmMsg)().ToList()
+                                        messages.Add(f.myMessageString)
+                                        f.myMessageAnswer = If(f.myMessageType = myMsgBoxType.FindEcu, myMsgBoxAnswer.Direct, myMsgBoxAnswer.Yes)
+                                        f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        answer.Stop()
+    End Sub
+
+    Private Function Picture(ByVal f As Form) As Byte()
+        Using bmp As New Bitmap(f.Width, f.Height), ms As New MemoryStream()
+            f.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+            bmp.Save(ms, Imaging.ImageFormat.Bmp)
+            Return ms.ToArray()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub MultiplyOnASelectedBlockChangesThoseCellsInTheEcuAndThe3dPlot()
+        Assert.True(ecu.Connect())
+        Dim before = CType(arrayData.fuel.raw.Clone(), UShort(,))
+        main.frmFuelGrid.SetupWindow()
+        main.Open3dFuelPlot()
+        Dim plot = Picture(frm3DFuelPlot)
+        Dim grid = main.frmFuelGrid.Grid
+        grid.ClearSelection()
+        grid.Item(2, 3).Selected = True
+        grid.Item(4, 5).Selected = True
+        windowWithFocus = 1
+        main.ToolStripMultDivideText.Text = "1.5"
+        main.AddMultiply(3)
+        Assert.NotEqual(plot, Picture(frm3DFuelPlot))
+        Dim after = CType(arrayData.fuel.raw.Clone(), UShort(,))
+        For c = 0 To arrayData.rpmPoints
+            For r = 0 To arrayData.loadPoints
+                Dim expected = before(c, r)
+                If c >= 2 And c <= 4 And r >= 3 And r <= 5 Then expected = FuelTimeToEcuUnits(CSng(EcuUnitsToFuelTime(before(c, r)).ToString("F2")) * 1.5F)
+                Assert.Equal(expected, after(c, r))
+            Next
+        Next
+        Array.Clear(arrayData.fuel.raw, 0, arrayData.fuel.raw.Length)
+        Assert.True(frmEthernet.ReadFuelArray())
+        Assert.Equal(after, arrayData.fuel.raw)
+    End Sub
+
+    <Fact>
+    Public Sub EachTableExportedAndImportedComesBackTheSame()
+        frmGlobal.ecuOnline = False
+        Dim tables = {arrayData.fuel.raw, arrayData.ignition.raw, arrayData.desiredLambda.raw}
+        For t = 1 To 3
+            Dim table = tables(t - 1)
+            For c = 0 To arrayData.rpmPoints
+                For r = 0 To arrayData.loadPoints
+                    table(c, r) = CUShort(Choose(t, 20 + (7 * c + 3 * r) Mod 200, 40 + (c + 2 * r) Mod 80, 70 + (3 * c + r) Mod 60))
+                Next
+            Next
+            Dim saved = CType(table.Clone(), UShort(,))
+            main.ExportDataToCsvFile(csv, t)
+            Array.Clear(table, 0, table.Length)
+            main.ImportDataFromCsvFile(csv, t)
+            Assert.Equal(saved, table)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AnImportedTargetLambdaTableIsWrittenToTheEcu()
+        Assert.True(ecu.Connect())
+        For c = 0 To arrayData.rpmPoints
+            arrayData.desiredLambda.raw(c, 2) = CUShort(85 + c)
+        Next
+        Dim saved = CType(arrayData.desiredLambda.raw.Clone(), UShort(,))
+        main.ExportDataToCsvFile(csv, 3)
+        Assert.True(frmEthernet.ReadDesiredLambdaArray())
+        main.ImportDataFromCsvFile(csv, 3)
+        Assert.True(frmGlobal.ecuOnline)
+        Array.Clear(arrayData.desiredLambda.raw, 0, arrayData.desiredLambda.raw.Length)
+        Assert.True(frmEthernet.ReadDesiredLambdaArray())
+        Assert.Equal(saved, arrayData.desiredLambda.raw)
+    End Sub
+
+    <Fact>
+    Public Sub AMalformedCsvGetsTheMessageAndLeavesTheTable()
+        frmGlobal.ecuOnline = False
+        Dim saved = CType(arrayData.ignition.raw.Clone(), UShort(,))
+        File.WriteAllLines(csv, {"Ignition Table (deg)", "TPS Percent", ", , 500, 1000", ", 100.0, 10.0, 12.0"})
+        messages.Clear()
+        main.ImportDataFromCsvFile(csv, 2)
+        Assert.Contains("File Error!", messages)
+        Assert.Equal(saved, arrayData.ignition.raw)
+    End Sub
+
+    <Fact>
+    Public Sub LongTermFactorsAreFoldedIntoTheFuelTableAndReset()
+        Assert.True(ecu.Connect())
+        Dim fuel = CType(arrayData.fuel.raw.Clone(), UShort(,))
+        Dim factors = CType(arrayData.lambdaCorrectionArray.Clone(), Short(,))
+        Assert.Contains(factors.Cast(Of Short)(), Function(v) v <> 0)
+        Dim window = garraLio.My.MyProject.Forms.frmLambdaArray
+        window.SetupWindow()
+        window.ApplyButton.PerformClick()
+        For c = 0 To arrayData.rpmPoints
+            For r = 0 To arrayData.loadPoints
+                Assert.Equal(FuelTimeToEcuUnits(CSng(EcuUnitsToFuelTime(fuel(c, r)) * ((1000.0 + factors(c, r) * 2.0) / 10) / 100)), CByte(arrayData.fuel.raw(c, r)))
+                Assert.Equal(0S, arrayData.lambdaCorrectionArray(c, r))
+            Next
+        Next
+        Assert.Equal("100.0", window.Grid.Item(0, 0).Value)
+    End Sub
+End Class
