@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Calibration files through frmMain: SaveDataToFile writes one, OpenDataFile reads its header and
-''' hands it to the reader of that version. Needs a display (Xvfb); message boxes are closed by a timer.
+''' hands it to the reader of that version. Needs a display (Xvfb); a timer answers each message box
+''' No (so the search at the start stays offline) and keeps its text.
 ''' </summary>
 Public Class FileTests
     Implements IDisposable
@@ -12,14 +13,16 @@ Public Class FileTests
     Private ReadOnly fileB As String = Path.Combine(Path.GetTempPath(), "garraLioB.ped")
 
     Public Sub New()
-        InitData()
         AddHandler closer.Tick, Sub()
                                     For Each f In Application.OpenForms.OfType(Of frmMsg)().ToList()
                                         messages.Add(f.myMessageString)
+                                        f.myMessageAnswer = myMsgBoxAnswer.No
                                         f.Close()
                                     Next
                                 End Sub
         closer.Start()
+        If Not main.Visible Then main.Show()
+        InitData()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

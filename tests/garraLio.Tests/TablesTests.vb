@@ -16,7 +16,6 @@ Public Class TablesTests
 
     Public Sub New(ByVal ecu As EcuStandIn)
         Me.ecu = ecu
-        If Not main.Visible Then main.Show()
         AddHandler answer.Tick, Sub()
                                     For Each f In Application.OpenForms.OfType(Of frmMsg)().ToList()
                                         messages.Add(f.myMessageString)
@@ -25,6 +24,7 @@ Public Class TablesTests
                                     Next
                                 End Sub
         answer.Start()
+        If Not main.Visible Then main.Show()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
