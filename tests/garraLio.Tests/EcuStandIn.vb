@@ -17,6 +17,7 @@ Public Class EcuStandIn
         AddHandler standIn.OutputDataReceived, Sub(s, e) Return
         standIn.BeginOutputReadLine()
         Threading.Thread.Sleep(1500)
+        If frmGlobal.frm3DFuelPlot Is Nothing Then frmGlobal.frm3DFuelPlot = New frm3dPlot(FUEL_TYPE)
         frmGlobal.InitData()
     End Sub
 
