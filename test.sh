@@ -11,7 +11,7 @@ done
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 passed=0; failed=0
 for dll in tests/calsaVex.Tests/bin/Debug/net48/calsaVex.Tests.dll tests/garraLio.Tests/bin/Debug/net48/garraLio.Tests.dll; do
-  out=$(timeout 900 mono "$runner" "$dll" -nologo -parallel none 2>&1); code=$?
+  out=$(timeout 900 mono "$runner" "$dll" -nologo -noappdomain -parallel none 2>&1); code=$?
   echo "$out"
   line=$(echo "$out" | grep -E "Total: [0-9]+" | tail -1)
   t=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/'); f=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')

@@ -11,7 +11,7 @@ Public Class EcuStandIn
         garraLio.My.MySettings.Default("EcuDirectAddress") = "127.0.0.1"
         garraLio.My.MySettings.Default("EcuNetworkAddress") = "127.0.0.1"
         garraLio.My.MySettings.Default("EcuPort") = 47100
-        Dim root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
+        Dim root As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(EcuStandIn).Assembly.Location), "..", "..", "..", "..", ".."))
         Dim exe As String = Path.Combine(root, "stubs", "ecu", "bin", "Debug", "net48", "ecu.exe")
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & garraLio.My.Settings.EcuPort)
         info.UseShellExecute = False
@@ -31,6 +31,7 @@ Public Class EcuStandIn
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        garraLio.My.MyProject.Forms.frmMain.Dispose()
         If Not standIn.HasExited Then standIn.Kill()
     End Sub
 End Class
