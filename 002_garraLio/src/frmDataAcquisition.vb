@@ -2194,7 +2194,7 @@ Public Class frmDataAcquisition
         Return rtnString
     End Function
 #End Region
-    Private Sub MyCancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MyCancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyCancelButton.Click
         cancelFlag = True
     End Sub
     Private percentFullLabel As System.Windows.Forms.Label

@@ -548,9 +548,9 @@ Partial Module frmEthernet
                         indexCount = 7
                         indexMaxArray = UBound(.channelArray)
                         For i = 0 To indexMaxArray
-                            ' Each step reads a channel value first, then a type value.
-                            .channelArray(i) = SignedIntConversion(baReadData(indexCount), baReadData(indexCount + 1))
-                            .typeArray(i) = SignedIntConversion(baReadData(indexCount + 2), baReadData(indexCount + 3))
+                            ' Each step reads a type value first, then a channel value, as WriteUserArrays sends them.
+                            .typeArray(i) = SignedIntConversion(baReadData(indexCount), baReadData(indexCount + 1))
+                            .channelArray(i) = SignedIntConversion(baReadData(indexCount + 2), baReadData(indexCount + 3))
                             indexCount = indexCount + 4
                         Next i
                         result = True

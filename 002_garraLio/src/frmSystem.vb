@@ -48,6 +48,7 @@ Partial Public Class frmSystem
         addItem("ECU Mac Address   ", myMacAddress)
         addItem("ECU IP Address    ", myIpAddress)
         Dim i As Integer
+        myIPHost = System.Net.Dns.GetHostEntry(System.Net.Dns.GetHostName())
         ' Adds one row per host address, and no row when the list is empty.
         For i = 0 To myIPHost.AddressList.Length - 1
             addItem("Local IP Address  ", myIPHost.AddressList(i).ToString)
