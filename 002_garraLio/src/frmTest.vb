@@ -241,6 +241,23 @@ Public Class frmTest
         testButton(1).Text = "Stop"
         testButton(2).Text = "Reset"
 
+        ' myButton tags are the BUTTON_ numbers that runTest takes.
+        For i = 0 To BUTTON_DIGITAL_OUTPUT
+            myButton(i) = New Button
+            With myButton(i)
+                Me.Controls.Add(myButton(i))
+                .Font = New Font("Arial", frmGlobal.fontSize8, FontStyle.Regular)
+                .Tag = i
+                .Size = New Point(leftOffset, topOffset)
+            End With
+            AddHandler myButton(i).Click, AddressOf myButton_Click
+        Next
+        myButton(BUTTON_FIND_ECU).Text = "Find ECU"
+        myButton(BUTTON_INJECTOR).Text = "Injector"
+        myButton(BUTTON_PEAK_AND_HOLD).Text = "Peak And Hold"
+        myButton(BUTTON_COIL).Text = "Coil"
+        myButton(BUTTON_DIGITAL_OUTPUT).Text = "Digital Output"
+
         moveWindow()
 
         ' Profile file numbering starts at 0 each time the window is built.
@@ -339,6 +356,11 @@ Public Class frmTest
         testButton(2).Location = New Point(30 + buttonWidth * 2, tmpY)
 
         setupCheckBox.Location = New Point(30 + buttonWidth * 3, tmpY)
+
+        ' The unit buttons stand in a column under the coil buttons.
+        For i = 0 To BUTTON_DIGITAL_OUTPUT
+            myButton(i).Location = New Point(coilFrame.Left, coilFrame.Bottom + 10 + 40 * i)
+        Next
 
     End Sub
 
