@@ -298,6 +298,11 @@ Partial Module frmGlobal
         saveWindow(12).width = 800
         saveWindow(12).height = 350
 
+        saveWindow(frmTablesWindowNumber).top = 100
+        saveWindow(frmTablesWindowNumber).left = 100
+        saveWindow(frmTablesWindowNumber).width = 800
+        saveWindow(frmTablesWindowNumber).height = 350
+
         ' This pass must run after the sizes are set and before the default windows are marked
         ' open. Its upper bound is frmDigitalNamesWindowNumber (69), the highest window number, so
         ' saveWindow needs at least 70 elements, and any higher window number has to raise this
