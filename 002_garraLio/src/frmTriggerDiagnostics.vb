@@ -1423,7 +1423,11 @@ Public Class frmTriggerDiagnostics
     Private Sub reDrawGraph()
         If setupFinishedFlag Then
             Me.SuspendLayout()
+            ' Mono raises RowHeightChanged for every height hidePlots sets, even an unchanged one,
+            ' so the flag is held off meanwhile or this would call itself without end.
+            setupFinishedFlag = False
             hidePlots()
+            setupFinishedFlag = True
             MoveGrid()
             FindMaxMin()
             ScalePlot()
