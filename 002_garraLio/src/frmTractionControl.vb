@@ -1172,7 +1172,7 @@ Public Class frmTractionControl
             Case TC_DESIRED_TYPE_MAP
                 Dim f As Single = EcuUnitsToPressure(data)
                 s = f.ToString("F1")
-            Case TC_DESIRED_TYPE_ANALOG_1 To PWM_TYPE_ANALOG_7
+            Case TC_DESIRED_TYPE_ANALOG_1 To TC_DESIRED_TYPE_ANALOG_7
                 Dim f As Single = EcuUnitsToVolts(data)
                 s = f.ToString("F2")
             Case TC_DESIRED_TYPE_ANALOG_8
@@ -1581,7 +1581,7 @@ Public Class frmTractionControl
                 If value > 3000 Then value = 3000
                 If value < 0 Then value = 0
                 newValue = value * 10
-            Case TC_DESIRED_TYPE_ANALOG_1 To PWM_TYPE_ANALOG_7 'Analog 1 To 7
+            Case TC_DESIRED_TYPE_ANALOG_1 To TC_DESIRED_TYPE_ANALOG_7 'Analog 1 To 7
                 If value > 5 Then value = 5
                 If value < 0 Then value = 0
                 newValue = VoltsToEcuUnits(value, 5)

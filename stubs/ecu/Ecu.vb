@@ -295,13 +295,8 @@ Module EcuStandIn
                 Copy(q, 34, b8, 460, 4)
                 Copy(q, 38, b8, 298, 162)
                 Return OK(q)
-            Case &H51 ' user[idx]: the write sends (type, channel) pairs, the read returns (channel, type)
-                Dim u = mem("40" & Arg(q, 6, 7))
-                Copy(q, 7, u, 4, 3)
-                For i = 0 To 16
-                    Copy(q, 10 + 4 * i, u, 9 + 4 * i, 2)
-                    Copy(q, 12 + 4 * i, u, 7 + 4 * i, 2)
-                Next
+            Case &H51 ' user[idx]: enable, type, channel, then (type, channel) pairs, as the read returns them
+                Copy(q, 7, mem("40" & Arg(q, 6, 7)), 4, 71)
                 Return OK(q)
             Case &H53 ' cylinder fuel compensation
                 Copy(q, 6, mem("09"), 583, 73)
