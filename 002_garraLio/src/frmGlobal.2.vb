@@ -377,6 +377,7 @@ Partial Module frmGlobal
         tcTypeArray = New String() {"Rate", "Slip"}
         tcDesiredTypeArray = New String() {"RPM", "TPS", "MAP", "Driven Wheel", "Non Driven Wheel", "Analog #1", "Analog #2", "Analog #3", "Analog #4", "Analog #5", "Analog #6", "Analog #7", "Analog #8"}
         cylinderCompFuelTypeArray = New String() {"RPM", "TPS", "MAP"}
+        infoLightArray = New String() {"Injector Over Current", "Coil Over Current", "Digital Output Over Current", "Air Temp Out of Range", "Coolant Temp Out of Range", "TPS Out of Range", "MAP Out of Range", "Barometer Out of Range", "Data Acquisition Running"}
         ReDim dataAcqStartConditionArray(17)
         ethernetTimeOutArray = New String() {"500 ms", "1 sec", "2 sec", "3 sec", "4 sec", "5 sec"}
         modelTypeArray = New String() {"Not Specified", "YFZ450", "KFX450", "LTR450"}
