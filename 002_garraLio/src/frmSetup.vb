@@ -154,9 +154,10 @@ Public Class frmSetup
 
     Private Sub setField(ByVal field As String, ByVal value As Integer)
         Dim info As Reflection.FieldInfo = GetType(engineDataType).GetField(field)
-        Dim boxed As Object = engineData
+        ' Held as ValueType, not Object: VB copies a boxed structure passed as Object.
+        Dim boxed As ValueType = engineData
         info.SetValue(boxed, Convert.ChangeType(value, info.FieldType))
-        engineData = CType(boxed, engineDataType)
+        engineData = DirectCast(boxed, engineDataType)
     End Sub
 
     ''' <summary>
