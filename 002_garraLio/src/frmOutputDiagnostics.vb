@@ -110,8 +110,8 @@ Public Class frmOutputDiagnostics
         End If
 
         ' This runs even when the close is cancelled and the form only hidden, so disables, fixed
-        ' timing and repeat are always off afterwards.
-        ResetDisables()
+        ' timing and repeat are always off afterwards. A window never shown has no controls yet.
+        If repeatCheckBox IsNot Nothing Then ResetDisables()
 
         frmMain.Cursor = System.Windows.Forms.Cursors.Default
 
