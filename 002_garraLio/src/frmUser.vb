@@ -594,7 +594,7 @@ Public Class frmUser
         frmEthernet.WriteUserArrays(CByte(myIndex))
     End Sub
     'Accepts an Ecu's data (what gets stored in the Ecu's EEPROM) and converts the data to the proper Engineering units string
-    Private Function decodeEcuDataType(ByVal data As Short) As String
+    Public Function decodeEcuDataType(ByVal data As Short) As String
         ' Turns a stored word into display text for the current type. Fuel and ignition show one
         ' decimal place.
         Dim myData As Single
@@ -721,7 +721,7 @@ Public Class frmUser
         frmEthernet.WriteUserArrays(CByte(myIndex))
     End Sub
     'Accepts an Ecu's data (what gets stored in the Ecu's EEPROM) and converts the data to the proper Engineering units string
-    Private Function decodeEcuDataChannel(ByVal data As Short) As String
+    Public Function decodeEcuDataChannel(ByVal data As Short) As String
         Dim myData As Single
         decodeEcuDataChannel = ""
         ' Display precision depends on the channel: volts get two decimals, frequency, TPS and PWM
