@@ -36,7 +36,7 @@ Public Class frmNotes
     ''' Sends the box's text when it differs from the notes held; the padding that
     ''' ConvertToDisplayableString adds is not a change.
     ''' </summary>
-    Private Sub WriteNotes()
+    Public Sub WriteNotes()
         If RTrim(TextBox1.Text) = RTrim(arrayData.infoString) Then Exit Sub
         arrayData.infoString = TextBox1.Text
         frmEthernet.WriteExtraArray(INFO_STRING_FIRST, INFO_STRING_LAST)
