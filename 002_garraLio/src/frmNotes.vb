@@ -28,16 +28,16 @@ Public Class frmNotes
             Height = saveWindow(windowNumber).height
         End If
         WindowState = saveWindow(windowNumber).windowState
-        Visible = True
         TextBox1.Text = RTrim(arrayData.infoString)
+        Visible = True
     End Sub
 
     ''' <summary>
-    ''' Sends the box's text when it differs from the notes held; the padding that
-    ''' ConvertToDisplayableString adds is not a change.
+    ''' Sends the box's text when the user has changed it since it was loaded or last sent.
     ''' </summary>
     Public Sub WriteNotes()
-        If RTrim(TextBox1.Text) = RTrim(arrayData.infoString) Then Exit Sub
+        If Not TextBox1.Modified Then Exit Sub
+        TextBox1.Modified = False
         arrayData.infoString = TextBox1.Text
         frmEthernet.WriteExtraArray(INFO_STRING_FIRST, INFO_STRING_LAST)
         frmMain.SetupEcuNotes()

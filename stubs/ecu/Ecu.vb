@@ -499,6 +499,18 @@ Module EcuStandIn
         PutW(r, 62, CInt(v.duty * 100))
         PutW(r, 66, CInt(tpsMv / 5000 * 1023 * 64))
         PutW(r, 94, CInt((95 + 49.89) / 0.1501 * 64))      ' system temperature 95 F
+        ' Converter counts (0..1023, times 64) of map, air, coolant and battery; user inputs: analog #1
+        ' follows the throttle volts, analog #2 swings 0..5 V, digital input #1 and frequency #1 follow rpm.
+        PutW(r, 64, CInt(v.map * 60) * 64) : PutW(r, 68, CInt(1023 - v.air * 3) * 64)
+        PutW(r, 70, CInt(1023 - v.water * 3) * 64) : PutW(r, 72, CInt(v.batt * 50) * 64)
+        For i = 0 To 1
+            Dim volts As Double = If(i = 0, tpsMv / 1000, 2.5 + 2.5 * Math.Sin(t))
+            PutW(r, 21 + 2 * i, CInt(volts * 1000))
+            PutW(r, 74 + 2 * i, CInt(volts / 5 * 1023) * 64)
+        Next
+        r(96) = If(v.rpm > 3000, CByte(1), CByte(0))
+        PutW(r, 103, CInt(v.rpm / 60 * 5))
+        mem("31")(149) = CByte(CInt(t) Mod 256)             ' running counter #1 counts seconds
         PutW(r, 113, CInt(v.lambda * 1000))
         PutW(r, 116, CInt(v.desired * 1000))
         PutW(r, 120, Math.Max(logPages.Count - 1, 0))

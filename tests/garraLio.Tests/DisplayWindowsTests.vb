@@ -30,7 +30,9 @@ Public Class DisplayWindowsTests
         Assert.True(ecu.Connect())
         Dim window As New frmNotes
         window.SetupWindow()
-        window.Controls(0).Text = "Cam +2, race fuel"
+        Dim box As Windows.Forms.TextBox = window.Controls(0)
+        box.Text = "Cam +2, race fuel"
+        box.Modified = True
         window.WriteNotes()
 
         frmGlobal.arrayData.infoString = ""
