@@ -10,57 +10,57 @@ Public Class ExistingWindowsTests
         Me.ecu = ecu
     End Sub
 
-    ' Sets (v <> 0) or reads (v = 0) the value the window edits, or writes it (write = True).
-    Private Function Field(ByVal window As String, ByVal v As Integer, Optional ByVal write As Boolean = False) As Integer
+    ' Sets (v given) or reads the value the window edits, or writes it (write = True).
+    Private Function Field(ByVal window As String, Optional ByVal v As Object = Nothing, Optional ByVal write As Boolean = False) As Integer
         With engineData
             Select Case window
                 Case "Accel"
                     If write Then Return -CInt(frmEthernet.WriteSetupBlock())
-                    If v <> 0 Then .decelFuelCompRpmDelta = v
+                    If v IsNot Nothing Then .decelFuelCompRpmDelta = v
                     Return .decelFuelCompRpmDelta
                 Case "Cylinder"
                     If write Then Return -CInt(frmEthernet.WriteSetupBlock())
-                    If v <> 0 Then .cylinderCompIgnitionArray(7) = v
+                    If v IsNot Nothing Then .cylinderCompIgnitionArray(7) = v
                     Return .cylinderCompIgnitionArray(7)
                 Case "Yfz"
                     If write Then Return -CInt(frmEthernet.WriteSetupBlock())
-                    If v <> 0 Then .yfzConfig = v
+                    If v IsNot Nothing Then .yfzConfig = v
                     Return .yfzConfig
                 Case "Tables"
                     If write Then Return -CInt(frmEthernet.WriteTableArrays())
-                    If v <> 0 Then arrayData.loadArray(25) = v
+                    If v IsNot Nothing Then arrayData.loadArray(25) = v
                     Return arrayData.loadArray(25)
                 Case "Lambda"
                     If write Then Return -CInt(frmEthernet.WriteLambda())
-                    If v <> 0 Then .lambdaMaxRpm = v
+                    If v IsNot Nothing Then .lambdaMaxRpm = v
                     Return .lambdaMaxRpm
                 Case "CompA"
                     If write Then Return -CInt(frmEthernet.WriteCompA(3))
-                    If v <> 0 Then .comp(3).array(3, 7) = v
+                    If v IsNot Nothing Then .comp(3).array(3, 7) = v
                     Return .comp(3).array(3, 7)
                 Case "Pwm"
                     If write Then Return -CInt(frmEthernet.WritePwm(5))
-                    If v <> 0 Then .pwm(5).array(7, 7) = v
+                    If v IsNot Nothing Then .pwm(5).array(7, 7) = v
                     Return .pwm(5).array(7, 7)
                 Case "PwmOutput"
                     If write Then Return -CInt(frmEthernet.WriteDigitalArrays())
-                    If v <> 0 Then .digitalOutputValues(19) = v
+                    If v IsNot Nothing Then .digitalOutputValues(19) = v
                     Return .digitalOutputValues(19)
                 Case "Iac"
                     If write Then Return -CInt(frmEthernet.WriteIdle())
-                    If v <> 0 Then .iacStartTime = v
+                    If v IsNot Nothing Then .iacStartTime = v
                     Return .iacStartTime
                 Case "User"
                     If write Then Return -CInt(frmEthernet.WriteUserArrays(6))
-                    If v <> 0 Then .user(6).channelArray(16) = v
+                    If v IsNot Nothing Then .user(6).channelArray(16) = v
                     Return .user(6).channelArray(16)
                 Case "Analog"
                     If write Then Return -CInt(frmEthernet.WriteAnalogArrays())
-                    If v <> 0 Then .analogCutPoints(3, 1) = v
+                    If v IsNot Nothing Then .analogCutPoints(3, 1) = v
                     Return .analogCutPoints(3, 1)
                 Case "Extra"
                     If write Then Return -CInt(frmEthernet.WriteExtra())
-                    If v <> 0 Then .SIextraS(7) = v
+                    If v IsNot Nothing Then .SIextraS(7) = v
                     Return .SIextraS(7)
             End Select
         End With
@@ -82,10 +82,13 @@ Public Class ExistingWindowsTests
     <InlineData("Extra")>
     Public Sub AWindowsWriteComesBackOnAFreshLoad(ByVal window As String)
         Assert.True(ecu.Connect())
+        Dim before As Integer = Field(window)
         Field(window, 99)
-        Assert.Equal(1, Field(window, 0, True))
+        Assert.Equal(1, Field(window, , True))
         Field(window, 1)
         Assert.True(ecu.Connect())
-        Assert.Equal(99, Field(window, 0))
+        Assert.Equal(99, Field(window))
+        Field(window, before)
+        Field(window, , True)
     End Sub
 End Class
