@@ -101,12 +101,6 @@ Public Class frmEthernetSetup
         Me.Controls.Add(timeOutCombo)
         timeOutCombo.MyFormatFlag = TextFormatFlags.HorizontalCenter
         timeOutCombo.Items.Clear()
-        ' Index 0 is 500 ms and index n is n seconds, as timeOutComboSelectedIndexChanged reads them.
-        ReDim ethernetTimeOutArray(10)
-        ethernetTimeOutArray(0) = "500 ms"
-        For i = 1 To UBound(ethernetTimeOutArray)
-            ethernetTimeOutArray(i) = i & " sec"
-        Next
         For i = 0 To UBound(ethernetTimeOutArray)
             timeOutCombo.Items.Add(ethernetTimeOutArray(i))
         Next
