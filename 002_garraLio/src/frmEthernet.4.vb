@@ -136,6 +136,27 @@ Partial Module frmEthernet
 
     End Function
 
+    ''' <summary>
+    ''' Sends count bytes of firmware from data(offset) as one block; an empty block (count 0)
+    ''' ends the transfer. Each block is answered with the OK reply.
+    ''' </summary>
+    Public Function SendFirmwareBlock(ByRef data() As Byte, ByVal offset As Integer, ByVal count As Integer) As Boolean
+
+        Dim sendBuffer(count + 5) As Byte
+        Dim receiveBuffer() As Byte
+
+        sendBuffer(0) = &H50
+        sendBuffer(1) = &H45
+        sendBuffer(2) = &H46                    ' "F" firmware block
+        sendBuffer(3) = &H7B                    ' {
+        sendBuffer(4) = frmGlobal.HighByteUI(CType(count, UShort))
+        sendBuffer(5) = frmGlobal.LowByteUI(CType(count, UShort))
+        If count > 0 Then Array.Copy(data, offset, sendBuffer, 6, count)
+        receiveBuffer = SendUdpData(sendBuffer)
+        SendFirmwareBlock = CheckForOK(receiveBuffer)
+
+    End Function
+
     Public Function WriteIgnitionArray(ByVal minRow As Integer, ByVal maxRow As Integer, ByVal minCol As Integer, ByVal maxCol As Integer) As Boolean
 
         Dim i As Integer
