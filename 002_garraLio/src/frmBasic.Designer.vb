@@ -30,6 +30,8 @@ Partial Class frmBasic
         Me.RevLimitBox = New garraLio.MyTextBox
         Me.IdleRpmBox = New garraLio.MyTextBox
         Me.RpmLabel = New System.Windows.Forms.Label
+        Me.RowLabel0 = New System.Windows.Forms.Label
+        Me.RowLabel1 = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
         'EnableCheckBox
@@ -42,9 +44,29 @@ Partial Class frmBasic
         '
         'Grid
         '
-        Me.Grid.Location = New System.Drawing.Point(10, 40)
+        Me.Grid.Location = New System.Drawing.Point(130, 40)
+        Me.Grid.ColumnHeadersHeight = 22
+        Me.Grid.MyTypeFlag = CType(100, Byte)
+        Me.Grid.MyUnitFlag = CType(100, Byte)
         Me.Grid.Name = "Grid"
-        Me.Grid.Size = New System.Drawing.Size(380, 75)
+        Me.Grid.RowHeadersVisible = False
+        Me.Grid.RowTemplate.Height = 22
+        Me.Grid.ScrollBars = System.Windows.Forms.ScrollBars.None
+        '
+        'RowLabel0
+        '
+        Me.RowLabel0.AutoSize = True
+        Me.RowLabel0.Location = New System.Drawing.Point(10, 66)
+        Me.RowLabel0.Name = "RowLabel0"
+        Me.RowLabel0.Text = "Fuel Trim (%)"
+        '
+        'RowLabel1
+        '
+        Me.RowLabel1.AutoSize = True
+        Me.RowLabel1.Location = New System.Drawing.Point(10, 88)
+        Me.RowLabel1.Name = "RowLabel1"
+        Me.RowLabel1.Text = "Ignition Trim (Deg)"
+        Me.Grid.Size = New System.Drawing.Size(230, 68)
         Me.Grid.TabIndex = 1
         '
         'Label1
@@ -94,6 +116,8 @@ Partial Class frmBasic
         Me.ClientSize = New System.Drawing.Size(400, 215)
         Me.Controls.Add(Me.EnableCheckBox)
         Me.Controls.Add(Me.Grid)
+        Me.Controls.Add(Me.RowLabel0)
+        Me.Controls.Add(Me.RowLabel1)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.RevLimitBox)
         Me.Controls.Add(Me.Label2)
@@ -111,6 +135,8 @@ Partial Class frmBasic
 
     End Sub
     Friend WithEvents EnableCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents RowLabel0 As System.Windows.Forms.Label
+    Friend WithEvents RowLabel1 As System.Windows.Forms.Label
     Friend WithEvents Grid As garraLio.MyOtherDataGridView
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label

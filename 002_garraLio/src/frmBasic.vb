@@ -63,16 +63,9 @@ Public Class frmBasic
     End Sub
 
     Private Sub SetupFrame()
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         With Grid
             .RowCount = 2
             .ColumnCount = 3
-            .RowHeadersWidth = 130
-            .Rows(FUEL_ROW).HeaderCell.Value = "Fuel Trim (%)"
-            .Rows(IGNITION_ROW).HeaderCell.Value = "Ignition Trim (Deg)"
-            .Columns(0).HeaderText = "Low RPM"
-            .Columns(1).HeaderText = "Mid RPM"
-            .Columns(2).HeaderText = "High RPM"
             For col As Integer = 0 To 2
                 .Columns(col).Width = 75
                 .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable

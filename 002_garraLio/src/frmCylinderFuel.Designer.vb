@@ -26,6 +26,7 @@ Partial Class frmCylinderFuel
         Me.EnableCheckBox = New System.Windows.Forms.CheckBox
         Me.Label1 = New System.Windows.Forms.Label
         Me.TypeComboBox = New garraLio.MyComboBox
+        Me.InputGrid = New garraLio.MyOtherDataGridView
         Me.Grid = New garraLio.MyOtherDataGridView
         Me.SuspendLayout()
         '
@@ -52,21 +53,39 @@ Partial Class frmCylinderFuel
         Me.TypeComboBox.Size = New System.Drawing.Size(80, 21)
         Me.TypeComboBox.TabIndex = 1
         '
+        'InputGrid
+        '
+        Me.InputGrid.ColumnHeadersVisible = False
+        Me.InputGrid.Location = New System.Drawing.Point(10, 62)
+        Me.InputGrid.Name = "InputGrid"
+        Me.InputGrid.RowHeadersVisible = False
+        Me.InputGrid.RowTemplate.Height = 22
+        Me.InputGrid.ScrollBars = System.Windows.Forms.ScrollBars.None
+        Me.InputGrid.Size = New System.Drawing.Size(73, 91)
+        Me.InputGrid.TabIndex = 2
+        '
         'Grid
         '
-        Me.Grid.Location = New System.Drawing.Point(10, 40)
+        Me.Grid.ColumnHeadersHeight = 22
+        Me.Grid.Location = New System.Drawing.Point(90, 40)
+        Me.Grid.MyTypeFlag = CType(0, Byte)
+        Me.Grid.MyUnitFlag = CType(100, Byte)
         Me.Grid.Name = "Grid"
-        Me.Grid.Size = New System.Drawing.Size(530, 115)
-        Me.Grid.TabIndex = 2
+        Me.Grid.RowHeadersWidth = 40
+        Me.Grid.RowTemplate.Height = 22
+        Me.Grid.ScrollBars = System.Windows.Forms.ScrollBars.None
+        Me.Grid.Size = New System.Drawing.Size(459, 113)
+        Me.Grid.TabIndex = 3
         '
         'frmCylinderFuel
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(550, 165)
+        Me.ClientSize = New System.Drawing.Size(560, 165)
         Me.Controls.Add(Me.EnableCheckBox)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.TypeComboBox)
+        Me.Controls.Add(Me.InputGrid)
         Me.Controls.Add(Me.Grid)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -82,5 +101,6 @@ Partial Class frmCylinderFuel
     Friend WithEvents EnableCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents TypeComboBox As garraLio.MyComboBox
+    Friend WithEvents InputGrid As garraLio.MyOtherDataGridView
     Friend WithEvents Grid As garraLio.MyOtherDataGridView
 End Class

@@ -59,24 +59,23 @@ Public Class frmCylinderFuel
     End Sub
 
     ''' <summary>
-    ''' Column 0 holds the input points, columns 1 to 8 the cylinders; rows are the four points.
+    ''' InputGrid holds the four input points; Grid the trims, a row per point and a column per
+    ''' cylinder.
     ''' </summary>
     Private Sub SetupFrame()
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         TypeComboBox.Items.Clear()
         TypeComboBox.Items.AddRange(cylinderCompFuelTypeArray)
         TypeComboBox.SelectedIndex = engineData.cylinderCompFuelType
         EnableCheckBox.Checked = (engineData.cylinderCompFuelEnable <> 0)
+        InputGrid.RowCount = 4
+        InputGrid.ColumnCount = 1
+        InputGrid.Columns(0).Width = 70
+        InputGrid.Visible = True
         With Grid
             .RowCount = 4
-            .ColumnCount = 9
-            .RowHeadersVisible = False
-            .Columns(0).Width = 70
-            For col As Integer = 1 To 8
-                .Columns(col).HeaderText = "Cyl " & col & " (%)"
-                .Columns(col).Width = 56
-            Next
-            For col As Integer = 0 To 8
+            .ColumnCount = 8
+            For col As Integer = 0 To 7
+                .Columns(col).Width = 52
                 .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
             Next
             .Visible = True
@@ -85,11 +84,10 @@ Public Class frmCylinderFuel
     End Sub
 
     Private Sub LoadValues()
-        Grid.Columns(0).HeaderText = cylinderCompFuelTypeArray(engineData.cylinderCompFuelType)
         For row As Integer = 0 To 3
-            Grid.Item(0, row).Value = InputToDisplay(engineData.cylinderCompFuelInputArray(row)).ToString("F1")
-            For col As Integer = 1 To 8
-                Grid.Item(col, row).Value = EcuUnitsToPercent(CUShort(engineData.cylinderCompFuelValueArray(row, col - 1))).ToString("F1")
+            InputGrid.Item(0, row).Value = InputToDisplay(engineData.cylinderCompFuelInputArray(row)).ToString("F1")
+            For col As Integer = 0 To 7
+                Grid.Item(col, row).Value = EcuUnitsToPercent(CUShort(engineData.cylinderCompFuelValueArray(row, col))).ToString("F1")
             Next
         Next
     End Sub
@@ -122,9 +120,9 @@ Public Class frmCylinderFuel
     ''' </summary>
     Public Sub enableCylinderComp()
         computeNumberOfCoilsAndInjectors()
-        For col As Integer = 1 To 8
-            Grid.Columns(col).ReadOnly = (col > numberOfCoilsAndInjectors)
-            Grid.Columns(col).DefaultCellStyle.BackColor = If(col > numberOfCoilsAndInjectors, DISABLE_COLOR, Color.White)
+        For col As Integer = 0 To 7
+            Grid.Columns(col).ReadOnly = (col >= numberOfCoilsAndInjectors)
+            Grid.Columns(col).DefaultCellStyle.BackColor = If(col >= numberOfCoilsAndInjectors, DISABLE_COLOR, Color.White)
         Next
     End Sub
 
@@ -141,6 +139,18 @@ Public Class frmCylinderFuel
         frmEthernet.WriteCylinderComp()
     End Sub
 
+    Private Sub InputGrid_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles InputGrid.CellEndEdit
+        Dim value As Single
+        Try
+            value = CSng(InputGrid.Item(0, e.RowIndex).Value)
+        Catch
+            value = 0
+        End Try
+        engineData.cylinderCompFuelInputArray(e.RowIndex) = DisplayToInput(value)
+        LoadValues()
+        frmEthernet.WriteCylinderComp()
+    End Sub
+
     Private Sub Grid_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Grid.CellEndEdit
         Dim value As Single
         Try
@@ -148,12 +158,8 @@ Public Class frmCylinderFuel
         Catch
             value = 0
         End Try
-        If e.ColumnIndex = 0 Then
-            engineData.cylinderCompFuelInputArray(e.RowIndex) = DisplayToInput(value)
-        Else
-            value = Math.Max(Math.Min(value, 200), 0)
-            engineData.cylinderCompFuelValueArray(e.RowIndex, e.ColumnIndex - 1) = CShort(PercentToEcuUnits(value))
-        End If
+        value = Math.Max(Math.Min(value, 200), 0)
+        engineData.cylinderCompFuelValueArray(e.RowIndex, e.ColumnIndex) = CShort(PercentToEcuUnits(value))
         LoadValues()
         frmEthernet.WriteCylinderComp()
     End Sub

@@ -54,7 +54,6 @@ Public Class frmFactors
         Me.WindowState = saveWindow(windowNumber).windowState
         Me.Visible = True
 
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         UpdateGraph()
     End Sub
 

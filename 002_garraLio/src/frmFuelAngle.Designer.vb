@@ -38,7 +38,7 @@ Partial Class frmFuelAngle
         '
         Me.Grid.Location = New System.Drawing.Point(10, 10)
         Me.Grid.Name = "Grid"
-        Me.Grid.Size = New System.Drawing.Size(780, 90)
+        Me.Grid.Size = New System.Drawing.Size(780, 80)
         Me.Grid.TabIndex = 0
         '
         'GridMenuStrip
@@ -82,7 +82,7 @@ Partial Class frmFuelAngle
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(800, 110)
+        Me.ClientSize = New System.Drawing.Size(800, 100)
         Me.ContextMenuStrip = Me.GridMenuStrip
         Me.Controls.Add(Me.Grid)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle

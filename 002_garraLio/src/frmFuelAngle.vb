@@ -7,9 +7,8 @@ Public Class frmFuelAngle
 
     Private windowNumber As Integer = frmFuelAngleWindowNumber
 
-    ' Row 0 shows the rpm points, row 1 the angles in degrees.
-    Private Const RPM_ROW As Integer = 0
-    Private Const ANGLE_ROW As Integer = 1
+    ' One row of angles in degrees under the rpm points (column headers from rpmLabels).
+    Private Const ANGLE_ROW As Integer = 0
     Private Const ANGLE_MAX As Single = 720
 
     Private selectedColMin As Integer
@@ -70,20 +69,15 @@ Public Class frmFuelAngle
     ''' rpm axis changes.
     ''' </summary>
     Public Sub setupGrids()
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         With Grid
-            .RowCount = 2
+            .RowCount = 1
             .ColumnCount = UBound(engineData.fuelAngleArray) + 1
-            .ColumnHeadersVisible = False
-            .RowHeadersWidth = 90
-            .Rows(RPM_ROW).HeaderCell.Value = "RPM"
-            .Rows(ANGLE_ROW).HeaderCell.Value = "Angle (Deg)"
-            .Rows(RPM_ROW).ReadOnly = True
-            .Rows(RPM_ROW).DefaultCellStyle.BackColor = DISABLE_COLOR
+            .MyUnitFlag = 7
+            .MyTypeFlag = 1
+            .RowHeadersWidth = 50
             For col As Integer = 0 To .ColumnCount - 1
                 .Columns(col).Width = 45
                 .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Item(col, RPM_ROW).Value = arrayData.rpmArray(col).ToString()
                 .Item(col, ANGLE_ROW).Value = EcuUnitsToAngle(engineData.fuelAngleArray(col)).ToString("F1")
             Next
             .Visible = True

@@ -25,13 +25,43 @@ Partial Class frmPeakAndHold
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPeakAndHold))
         Me.Grid = New garraLio.MyOtherDataGridView
         Me.AdaptiveCheckBox = New System.Windows.Forms.CheckBox
+        Me.RowLabel0 = New System.Windows.Forms.Label
+        Me.RowLabel1 = New System.Windows.Forms.Label
+        Me.RowLabel2 = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
         'Grid
         '
-        Me.Grid.Location = New System.Drawing.Point(10, 35)
+        Me.Grid.Location = New System.Drawing.Point(110, 35)
+        Me.Grid.ColumnHeadersHeight = 22
+        Me.Grid.MyTypeFlag = CType(100, Byte)
+        Me.Grid.MyUnitFlag = CType(100, Byte)
         Me.Grid.Name = "Grid"
-        Me.Grid.Size = New System.Drawing.Size(500, 95)
+        Me.Grid.RowHeadersVisible = False
+        Me.Grid.RowTemplate.Height = 22
+        Me.Grid.ScrollBars = System.Windows.Forms.ScrollBars.None
+        '
+        'RowLabel0
+        '
+        Me.RowLabel0.AutoSize = True
+        Me.RowLabel0.Location = New System.Drawing.Point(10, 61)
+        Me.RowLabel0.Name = "RowLabel0"
+        Me.RowLabel0.Text = "Peak Duty (%)"
+        '
+        'RowLabel1
+        '
+        Me.RowLabel1.AutoSize = True
+        Me.RowLabel1.Location = New System.Drawing.Point(10, 83)
+        Me.RowLabel1.Name = "RowLabel1"
+        Me.RowLabel1.Text = "Delay"
+        '
+        'RowLabel2
+        '
+        Me.RowLabel2.AutoSize = True
+        Me.RowLabel2.Location = New System.Drawing.Point(10, 105)
+        Me.RowLabel2.Name = "RowLabel2"
+        Me.RowLabel2.Text = "Flyback"
+        Me.Grid.Size = New System.Drawing.Size(395, 90)
         Me.Grid.TabIndex = 1
         '
         'AdaptiveCheckBox
@@ -48,6 +78,9 @@ Partial Class frmPeakAndHold
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(520, 140)
         Me.Controls.Add(Me.Grid)
+        Me.Controls.Add(Me.RowLabel0)
+        Me.Controls.Add(Me.RowLabel1)
+        Me.Controls.Add(Me.RowLabel2)
         Me.Controls.Add(Me.AdaptiveCheckBox)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -60,6 +93,9 @@ Partial Class frmPeakAndHold
         Me.PerformLayout()
 
     End Sub
+    Friend WithEvents RowLabel0 As System.Windows.Forms.Label
+    Friend WithEvents RowLabel1 As System.Windows.Forms.Label
+    Friend WithEvents RowLabel2 As System.Windows.Forms.Label
     Friend WithEvents Grid As garraLio.MyOtherDataGridView
     Friend WithEvents AdaptiveCheckBox As System.Windows.Forms.CheckBox
 End Class

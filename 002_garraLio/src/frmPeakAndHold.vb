@@ -8,7 +8,8 @@ Public Class frmPeakAndHold
     Private windowNumber As Integer = frmPeakAndHoldWindowNumber
     Private setupFlag As Boolean
 
-    ' Grid rows: duty (percent of 256 counts), delay and flyback (unit counts).
+    ' Grid rows: duty (percent of 256 counts), delay and flyback (unit counts); columns are the
+    ' injectors, numbered by the grid.
     Private Const DUTY_ROW As Integer = 0
     Private Const DELAY_ROW As Integer = 1
     Private Const FLYBACK_ROW As Integer = 2
@@ -64,16 +65,10 @@ Public Class frmPeakAndHold
     End Sub
 
     Private Sub SetupFrame()
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         With Grid
             .RowCount = 3
             .ColumnCount = 8
-            .RowHeadersWidth = 100
-            .Rows(DUTY_ROW).HeaderCell.Value = "Peak Duty (%)"
-            .Rows(DELAY_ROW).HeaderCell.Value = "Delay"
-            .Rows(FLYBACK_ROW).HeaderCell.Value = "Flyback"
             For col As Integer = 0 To 7
-                .Columns(col).HeaderText = "Inj " & (col + 1)
                 .Columns(col).Width = 48
                 .Columns(col).SortMode = DataGridViewColumnSortMode.NotSortable
             Next

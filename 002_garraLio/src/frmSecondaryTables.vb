@@ -42,7 +42,6 @@ Public Class frmSecondaryTables
         Me.WindowState = saveWindow(windowNumber).windowState
         Me.Visible = True
 
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
         setupEnables()
     End Sub
 
