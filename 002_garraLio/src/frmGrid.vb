@@ -88,7 +88,7 @@ Public Class frmGrid
     ''' from the current lookup. forceCursorUpdateFlag makes the next updateCursor repaint it
     ''' together with the dot.
     ''' </summary>
-    Private Sub frmGrid_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmGrid_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Grid.Enter
         Select Case arrayIndex
             Case FUEL_ARRAY_INDEX
                 windowWithFocus = 1
