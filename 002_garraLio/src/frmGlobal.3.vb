@@ -303,6 +303,11 @@ Partial Module frmGlobal
         saveWindow(frmTablesWindowNumber).width = 800
         saveWindow(frmTablesWindowNumber).height = 350
 
+        saveWindow(frmDesiredLambdaWindowNumber).top = 110
+        saveWindow(frmDesiredLambdaWindowNumber).left = 0
+        saveWindow(frmDesiredLambdaWindowNumber).width = screenWidth - 500
+        saveWindow(frmDesiredLambdaWindowNumber).height = track_science_height
+
         ' This pass must run after the sizes are set and before the default windows are marked
         ' open. Its upper bound is frmDigitalNamesWindowNumber (69), the highest window number, so
         ' saveWindow needs at least 70 elements, and any higher window number has to raise this
