@@ -64,9 +64,11 @@ Partial Public Class frmMain
         myHelp.HelpNamespace = System.IO.Path.Combine(startUpDirectory, HELP_FILE_NAME_CHM)
     End Sub
 
-    ' Child windows only hide while overrideDisposeFlag is set, which would cancel this close too.
+    ' Child windows only hide while overrideDisposeFlag is set. Their FormClosing runs before this
+    ' one and their cancel is handed on to this close, so it is taken back here.
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         overrideDisposeFlag = False
+        e.Cancel = False
     End Sub
 
 #Region "menu Handlers"
