@@ -27,6 +27,7 @@ Public Class frmLoad
         Dim result As Boolean
 
         firmwareUpdateFileName = FileBox.Text
+        StatusLabel.Text = ""
         If Not System.IO.File.Exists(firmwareUpdateFileName) Then
             StatusLabel.Text = "File not found!"
             Exit Sub

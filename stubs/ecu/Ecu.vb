@@ -295,13 +295,8 @@ Module EcuStandIn
                 Copy(q, 34, b8, 460, 4)
                 Copy(q, 38, b8, 298, 162)
                 Return OK(q)
-            Case &H51 ' user[idx]: the write sends (type, channel) pairs, the read returns (channel, type)
-                Dim u = mem("40" & Arg(q, 6, 7))
-                Copy(q, 7, u, 4, 3)
-                For i = 0 To 16
-                    Copy(q, 10 + 4 * i, u, 9 + 4 * i, 2)
-                    Copy(q, 12 + 4 * i, u, 7 + 4 * i, 2)
-                Next
+            Case &H51 ' user[idx]: enable, type, channel, then (type, channel) pairs, as the read returns them
+                Copy(q, 7, mem("40" & Arg(q, 6, 7)), 4, 71)
                 Return OK(q)
             Case &H53 ' cylinder fuel compensation
                 Copy(q, 6, mem("09"), 583, 73)
@@ -428,6 +423,7 @@ Module EcuStandIn
                 mem("04")(4 + i * 25 + j) = CByte(40 + 6 * i)                           ' fuel
                 mem("05")(4 + i * 25 + j) = CByte(40 + 2 * (10 + 0.8 * j - 0.3 * i))    ' ignition
                 mem("06")(4 + i * 25 + j) = 100                                          ' lambda 1.00
+                mem("0F")(4 + i * 25 + j) = CByte((j - i + 256) Mod 256)                 ' learned long term factors, -5% to +4.8%
             Next
         Next
         For n = 0 To 5 : Array.Copy(mem(Hex2(4 + n Mod 3)), mem("12" & n), 654) : Next
@@ -499,6 +495,18 @@ Module EcuStandIn
         PutW(r, 62, CInt(v.duty * 100))
         PutW(r, 66, CInt(tpsMv / 5000 * 1023 * 64))
         PutW(r, 94, CInt((95 + 49.89) / 0.1501 * 64))      ' system temperature 95 F
+        ' Converter counts (0..1023, times 64) of map, air, coolant and battery; user inputs: analog #1
+        ' follows the throttle volts, analog #2 swings 0..5 V, digital input #1 and frequency #1 follow rpm.
+        PutW(r, 64, CInt(v.map * 60) * 64) : PutW(r, 68, CInt(1023 - v.air * 3) * 64)
+        PutW(r, 70, CInt(1023 - v.water * 3) * 64) : PutW(r, 72, CInt(v.batt * 50) * 64)
+        For i = 0 To 1
+            Dim volts As Double = If(i = 0, tpsMv / 1000, 2.5 + 2.5 * Math.Sin(t))
+            PutW(r, 21 + 2 * i, CInt(volts * 1000))
+            PutW(r, 74 + 2 * i, CInt(volts / 5 * 1023) * 64)
+        Next
+        r(96) = If(v.rpm > 3000, CByte(1), CByte(0))
+        PutW(r, 103, CInt(v.rpm / 60 * 5))
+        mem("31")(149) = CByte(CInt(t) Mod 256)             ' running counter #1 counts seconds
         PutW(r, 113, CInt(v.lambda * 1000))
         PutW(r, 116, CInt(v.desired * 1000))
         PutW(r, 120, Math.Max(logPages.Count - 1, 0))

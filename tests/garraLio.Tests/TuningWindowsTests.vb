@@ -35,7 +35,7 @@ Public Class TuningWindowsTests
         window.SetupWindow()
         Dim before As Short = frmGlobal.engineData.fuelAngleArray(3)
         window.Grid.ClearSelection()
-        window.Grid.Item(3, 1).Selected = True
+        window.Grid.Item(3, 0).Selected = True
         window.ModifyGrid(5, 1)
         frmGlobal.engineData.fuelAngleArray(3) = 0
         Assert.True(ecu.Connect())
