@@ -44,13 +44,16 @@ Module EcuStandIn
         Public iLoad, jRpm As Integer
     End Class
 
+    Dim hardwareId As Byte ' second command-line argument, 0 (full) when left out
+
     Function Main(ByVal args() As String) As Integer
         Dim port As Integer
         If args.Length < 1 OrElse Not Integer.TryParse(args(0), port) OrElse port < 1 OrElse port > 65535 _
             OrElse port = 54321 OrElse port = PC_PORT Then
-            Console.WriteLine("usage: ecu.exe <port>   (not 54321/54322, which the PC program holds)")
+            Console.WriteLine("usage: ecu.exe <port> [hardware id]   (not 54321/54322, which the PC program holds)")
             Return 1
         End If
+        If args.Length > 1 Then hardwareId = CByte(args(1))
         LoadDefaults()
         saved = CopyOf(mem)
         udp = New UdpClient(New IPEndPoint(IPAddress.Loopback, port))
@@ -98,13 +101,14 @@ Module EcuStandIn
         Select Case cmd
             Case &H68 ' hello: 'E1' online, own address, a MAC
                 Dim r = Reply(q, 16)
-                r(3) = 0
+                r(3) = hardwareId
                 r(4) = &H45 : r(5) = &H31
                 Array.Copy(CType(udp.Client.LocalEndPoint, IPEndPoint).Address.GetAddressBytes(), 0, r, 6, 4)
                 r(10) = 2 : r(15) = 1
                 Return r
-            Case &H11 ' version 3.3.13.0 on both processors, hardwareId 0
+            Case &H11 ' version 3.3.13.0 on both processors, and the hardware id
                 Dim r = Reply(q, 64)
+                r(5) = hardwareId
                 r(6) = 3 : r(7) = 3 : r(8) = 13 : r(9) = 3 : r(10) = 3 : r(11) = 13
                 Return r
             Case &H32 ' save to EEPROM: error count 0
