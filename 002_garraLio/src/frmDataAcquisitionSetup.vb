@@ -119,7 +119,7 @@ Public Class frmDataAcquisitionSetup
             For Each item As String In filterTypeArray
                 filterCombo(i).Items.Add(item)
             Next
-            Dim filter As Byte = IIf(i < FREQ_ROW, engineData.analogChannelFilter(i), engineData.frequencyChannelFilter(i Mod FREQ_ROW))
+            Dim filter As Byte = If(i < FREQ_ROW, engineData.analogChannelFilter(i), engineData.frequencyChannelFilter(i Mod FREQ_ROW))
             filterCombo(i).SelectedIndex = IIf(filter <= UBound(filterTypeArray), filter, -1)
         Next
         setupFlag = False
