@@ -16,9 +16,12 @@ Public Class EcuStandIn
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & garraLio.My.Settings.EcuPort)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
         standIn = Process.Start(info)
         AddHandler standIn.OutputDataReceived, Sub(s, e) Return
+        AddHandler standIn.ErrorDataReceived, Sub(s, e) Return
         standIn.BeginOutputReadLine()
+        standIn.BeginErrorReadLine()
         Threading.Thread.Sleep(1500)
         garraLio.My.MyProject.Forms.frmMain.SetupProgram()
     End Sub
@@ -31,8 +34,8 @@ Public Class EcuStandIn
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        garraLio.My.MyProject.Forms.frmMain.Dispose()
         If Not standIn.HasExited Then standIn.Kill()
+        garraLio.My.MyProject.Forms.frmMain.Dispose()
     End Sub
 End Class
 
