@@ -52,8 +52,9 @@ Public Class MyDataGridView
     End Sub
 
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        ' Enter ends the edit and keeps the current cell.
         If keyData = Keys.Enter Then
-            keyData = Keys.Control Or Keys.Enter
+            Return EndEdit()
         End If
         Return MyBase.ProcessDialogKey(keyData)
     End Function
@@ -472,6 +473,12 @@ Public Class MyToolStripTextBox
     Public Sub New()
         Me.TextBoxTextAlign = HorizontalAlignment.Center
     End Sub
+
+    ' The box keeps the size it is given: Mono lays a hosted text box out at its text's width,
+    ' which is none while the box is empty, and the box then stays one pixel wide.
+    Public Overrides Function GetPreferredSize(ByVal constrainingSize As Size) As Size
+        Return Size
+    End Function
 
 End Class
 

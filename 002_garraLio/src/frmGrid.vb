@@ -88,7 +88,7 @@ Public Class frmGrid
     ''' from the current lookup. forceCursorUpdateFlag makes the next updateCursor repaint it
     ''' together with the dot.
     ''' </summary>
-    Private Sub frmGrid_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Grid.Enter
+    Private Sub frmGrid_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Select Case arrayIndex
             Case FUEL_ARRAY_INDEX
                 windowWithFocus = 1
@@ -130,6 +130,14 @@ Public Class frmGrid
 
         forceCursorUpdateFlag = True
     End Sub
+
+    ' Mono raises no Activated on a click into an MDI child, so the grid's Enter stands in for it.
+    ' A click back from the toolbar's factor boxes finds this window active already, and the
+    ' factor typed there is kept.
+    Private Sub Grid_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Grid.Enter
+        If windowWithFocus <> WindowNumber Then frmGrid_Activated(sender, e)
+    End Sub
+
     Sub setupGridMenuStrip()
         ' The padding lines up the values because SetupWindow gives these items Courier New, a
         ' fixed-width font.

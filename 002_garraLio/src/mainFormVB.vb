@@ -20,9 +20,14 @@ Partial Public Class frmMain
         InitializeComponent()
     End Sub
 
-    ' The start: the data and windows, then the search for the unit and the live polling.
+    ' The start: the data and windows, the main window placed from its slot, then the search for
+    ' the unit and the live polling.
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         SetupProgram()
+        Top = saveWindow(0).top
+        Left = saveWindow(0).left
+        Width = saveWindow(0).width
+        Height = saveWindow(0).height
         Show()
         ecuOnline = FindEcu(True)
         If ecuOnline Then

@@ -47,11 +47,16 @@ Public Class TablesTests
         main.Open3dFuelPlot()
         Dim plot = Picture(frm3DFuelPlot)
         Dim grid = main.frmFuelGrid.Grid
+        Dim box = main.ToolStripMultDivideText
+        grid.Focus()
+        Assert.Equal(1, windowWithFocus)
+        Assert.Equal(box.Width, box.TextBox.Width)
+        box.Focus()
+        box.Text = "1.5"
+        grid.Focus()
         grid.ClearSelection()
         grid.Item(2, 3).Selected = True
         grid.Item(4, 5).Selected = True
-        windowWithFocus = 1
-        main.ToolStripMultDivideText.Text = "1.5"
         main.AddMultiply(3)
         Assert.NotEqual(plot, Picture(frm3DFuelPlot))
         Dim after = CType(arrayData.fuel.raw.Clone(), UShort(,))
@@ -65,6 +70,32 @@ Public Class TablesTests
         Array.Clear(arrayData.fuel.raw, 0, arrayData.fuel.raw.Length)
         Assert.True(frmEthernet.ReadFuelArray())
         Assert.Equal(after, arrayData.fuel.raw)
+    End Sub
+
+    <Fact>
+    Public Sub EnterOnAnEditedCellWritesItAndKeepsTheCell()
+        Assert.True(ecu.Connect())
+        main.frmIgnitionGrid.SetupWindow()
+        Dim grid = main.frmIgnitionGrid.Grid
+        grid.Focus()
+        grid.ClearSelection()
+        grid.CurrentCell = grid.Item(6, 7)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = "21.5"
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {Keys.Enter})
+        Assert.False(grid.IsCurrentCellInEditMode)
+        Assert.Same(grid.Item(6, 7), grid.CurrentCell)
+        Dim written = arrayData.ignition.raw(6, 7)
+        arrayData.ignition.raw(6, 7) = 0
+        Assert.True(frmEthernet.ReadIgnitionArray())
+        Assert.Equal(written, arrayData.ignition.raw(6, 7))
+        Assert.Equal("21.5", grid.Item(6, 7).Value)
+    End Sub
+
+    <Fact>
+    Public Sub TheStartPlacesTheMainWindowFromItsSlot()
+        Assert.Equal(New Rectangle(saveWindow(0).left, saveWindow(0).top, saveWindow(0).width, saveWindow(0).height), main.Bounds)
+        Assert.Equal(main.ClientSize.Width, main.ToolStrip3.Right)
     End Sub
 
     <Fact>
