@@ -2,7 +2,8 @@
 ' It answers the UDP commands that garraLio's frmEthernet sends. It binds 127.0.0.1 at the port
 ' given on its command line and sends each reply to the sender's address at port 54322, the PC
 ' program's fixed receive port. Every block it serves starts from plain defaults built below; each
-' write is stored where the matching read returns it, and a few live values move with time.
+' write is stored where the matching read returns it, and a few live values move with time. The
+' air and coolant temperature compensation factors follow the tables 0x2B writes.
 ' Usage: mono ecu.exe <port>
 Module EcuStandIn
 
@@ -40,7 +41,7 @@ Module EcuStandIn
     Dim firmware As New List(Of Byte)
 
     Class Live
-        Public rpm, tps, map, air, water, batt, lambda, desired, fuelMs, ign, duty As Double
+        Public rpm, tps, map, air, water, batt, lambda, desired, fuelMs, ign, duty, load As Double
         Public iLoad, jRpm As Integer
     End Class
 
@@ -455,10 +456,10 @@ Module EcuStandIn
         v.air = 75 + 5 * Math.Sin(2 * Math.PI * t / 300)
         v.water = 190 - 120 * Math.Exp(-t / 120)
         v.lambda = 1 + 0.03 * Math.Sin(2 * Math.PI * t / 3)
-        Dim load As Double = If(b8(8) = 0, v.map * 100, v.tps * 10)
+        v.load = If(b8(8) = 0, v.map * 100, v.tps * 10)     ' in the load axes' units
         v.iLoad = 0 : v.jRpm = 0
         For i = 0 To 24
-            If GetW(b9, 65 + 2 * i) <= load Then v.iLoad = i
+            If GetW(b9, 65 + 2 * i) <= v.load Then v.iLoad = i
         Next
         For j = 0 To 23
             If GetW(b9, 117 + 2 * j) <= v.rpm Then v.jRpm = j
@@ -516,7 +517,41 @@ Module EcuStandIn
         PutW(r, 120, Math.Max(logPages.Count - 1, 0))
         PutW(r, 126, CInt(t * 100) Mod 65536)
         r(172) = CByte(b8(10) + 1) : r(173) = CByte(b8(10) + 1)
+        ' Compensation factors: fuel air, coolant; ignition air, coolant (0x2B tables 0..3).
+        PutW(r, 180, TempComp(0, v.air * 10, v.load))
+        PutW(r, 182, TempComp(1, v.water * 10, v.load))
+        PutW(r, 204, TempComp(2, v.air * 10, v.load))
+        PutW(r, 206, TempComp(3, v.water * 10, v.load))
         Return r
+    End Function
+
+    ' Temperature compensation table idx (as 0x3F returns it: 4 enable, 5 temperature axis, 21 load
+    ' axis, 29 values by load row then temperature column, S16 words) read at a temperature in
+    ' tenths of a degree and a load in its axis' units. The values are tenths of a percent (fuel)
+    ' or of a degree (ignition), as the factors are sent; 0 while the table is disabled.
+    Function TempComp(ByVal idx As Integer, ByVal temp As Double, ByVal load As Double) As Integer
+        Const TEMPS As Integer = 8, LOADS As Integer = 4   ' the sizes InitData gives engineData.comp
+        Dim c = mem("3F" & idx)
+        If c(4) = 0 Then Return 0
+        Dim col As Double = AxisPos(c, 5, TEMPS, temp), row As Double = AxisPos(c, 21, LOADS, load)
+        Dim j0 As Integer = CInt(Math.Floor(col)), i0 As Integer = CInt(Math.Floor(row))
+        Dim j1 As Integer = Math.Min(j0 + 1, TEMPS - 1), i1 As Integer = Math.Min(i0 + 1, LOADS - 1)
+        Dim cell = Function(i As Integer, j As Integer) GetS(c, 29 + 2 * (i * TEMPS + j))
+        Dim a As Double = cell(i0, j0) + (cell(i0, j1) - cell(i0, j0)) * (col - j0)
+        Dim b As Double = cell(i1, j0) + (cell(i1, j1) - cell(i1, j0)) * (col - j0)
+        Return CInt(a + (b - a) * (row - i0))
+    End Function
+
+    ' Fractional index of x on an axis of n S16 words at off, rising or falling: linear between
+    ' the two neighbouring breakpoints, clamped at the ends.
+    Function AxisPos(ByVal a() As Byte, ByVal off As Integer, ByVal n As Integer, ByVal x As Double) As Double
+        Dim s As Integer = If(GetS(a, off + 2 * (n - 1)) < GetS(a, off), -1, 1)
+        If x * s <= GetS(a, off) * s Then Return 0
+        For k = 0 To n - 2
+            Dim lo As Double = GetS(a, off + 2 * k) * s, hi As Double = GetS(a, off + 2 * k + 2) * s
+            If x * s < hi Then Return k + (x * s - lo) / (hi - lo)
+        Next
+        Return n - 1
     End Function
 
     '---------------------------------------------------------------------------------------------
