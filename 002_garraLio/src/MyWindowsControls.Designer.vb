@@ -237,8 +237,9 @@ Public Class MyOtherDataGridView
     End Sub
 
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        ' Enter ends the edit and keeps the current cell.
         If keyData = Keys.Enter Then
-            keyData = Keys.Control Or Keys.Enter
+            Return EndEdit()
         End If
 
         If keyData = Keys.Tab Or keyData = (Keys.Tab Or Keys.Shift) Then

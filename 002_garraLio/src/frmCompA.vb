@@ -41,6 +41,9 @@ Public Class frmCompA
 
         ' Add any initialization after the InitializeComponent() call.
         myIndex = typeFlag
+        ' The font is set before any control is built: set later, under SuspendLayout, Mono
+        ' scales the built grids to it when the layout resumes.
+        Me.Font = New System.Drawing.Font("Arial", fontSize8, FontStyle.Regular)
         Select Case typeFlag
             Case 0
                 windowNumber = frmCompA0WindowNumber
@@ -200,7 +203,6 @@ Public Class frmCompA
     End Sub
 
     Private Sub SetupFrame()
-        Me.Font = New System.Drawing.Font("Arial", fontSize8, FontStyle.Regular)
 
         '*****************************************
         ' setup the base frame that will hold the other items

@@ -45,6 +45,9 @@ Public Class frmPwm
         ' Add any initialization after the InitializeComponent() call.
 
         myIndex = typeFlag
+        ' The font is set before any control is built: set later, under SuspendLayout, Mono
+        ' scales the built grids to it when the layout resumes.
+        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
 
         ' This sets only the title and windowNumber; the controls do not exist yet.
         updateForm()
@@ -258,8 +261,6 @@ Public Class frmPwm
     End Sub
 
     Private Sub SetupFrame()
-
-        Me.Font = New Font("Arial", fontSize8, FontStyle.Regular)
 
         frame(0) = New MyFrameBox
         Me.Controls.Add(frame(0))

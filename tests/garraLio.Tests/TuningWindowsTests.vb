@@ -42,4 +42,38 @@ Public Class TuningWindowsTests
         Assert.Equal(before + 50, CInt(frmGlobal.engineData.fuelAngleArray(3)))
         window.Close()
     End Sub
+    <Fact>
+    Public Sub EnterOnAnEditedTemperatureAxisCellOfACompensationWindowWritesIt()
+        Assert.True(ecu.Connect())
+        Dim window As New frmCompA(0)
+        window.SetupWindow()
+        CType(window.Controls(3), CheckBox).Checked = True
+        Dim tempGrid As DataGridView = window.Controls(2).Controls(0)
+        tempGrid.Focus()
+        tempGrid.CurrentCell = tempGrid.Item(7, 0)
+        tempGrid.BeginEdit(True)
+        tempGrid.EditingControl.Text = "180"
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tempGrid, {Keys.Enter})
+        Assert.False(tempGrid.IsCurrentCellInEditMode)
+        Assert.Same(tempGrid.Item(7, 0), tempGrid.CurrentCell)
+        frmGlobal.engineData.comp(0).tempArray(7) = 0
+        Assert.True(frmEthernet.ReadCompA(0))
+        Assert.Equal(frmGlobal.TemperatureToEcuUnits(180), frmGlobal.engineData.comp(0).tempArray(7))
+        window.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub TheCompensationAndPwmWindowsShowEveryAxisCell()
+        Assert.True(ecu.Connect())
+        Dim comp As New frmCompA(1)
+        comp.SetupWindow()
+        Assert.Equal(4, CType(comp.Controls(1).Controls(0), DataGridView).DisplayedRowCount(False))
+        Assert.Equal(8, CType(comp.Controls(2).Controls(0), DataGridView).DisplayedColumnCount(False))
+        Dim pwm As New frmPwm(0)
+        pwm.SetupWindow()
+        Assert.Equal(8, CType(pwm.Controls(1).Controls(0), DataGridView).DisplayedRowCount(False))
+        Assert.Equal(8, CType(pwm.Controls(2).Controls(0), DataGridView).DisplayedColumnCount(False))
+        comp.Dispose()
+        pwm.Dispose()
+    End Sub
 End Class
