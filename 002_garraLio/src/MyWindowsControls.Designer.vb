@@ -51,10 +51,28 @@ Public Class MyDataGridView
         End If
     End Sub
 
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        ' Mono begins the edit of a clicked current cell before it selects it, so a plain click
+        ' selects the cell first.
+        Dim hit As HitTestInfo = HitTest(e.X, e.Y)
+        If ModifierKeys = Keys.None And hit.Type = DataGridViewHitTestType.Cell Then
+            ClearSelection()
+            Rows(hit.RowIndex).Cells(hit.ColumnIndex).Selected = True
+        End If
+        MyBase.OnMouseDown(e)
+    End Sub
+
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
         ' Enter ends the edit and keeps the current cell.
         If keyData = Keys.Enter Then
             Return EndEdit()
+        End If
+        ' Mono's Escape cancels the edit without CellEndEdit and leaves the focus on the hidden editing box.
+        If keyData = Keys.Escape And IsCurrentCellInEditMode Then
+            CancelEdit()
+            OnCellEndEdit(New DataGridViewCellEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex))
+            Focus()
+            Return True
         End If
         Return MyBase.ProcessDialogKey(keyData)
     End Function
@@ -236,10 +254,28 @@ Public Class MyOtherDataGridView
         End If
     End Sub
 
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        ' Mono begins the edit of a clicked current cell before it selects it, so a plain click
+        ' selects the cell first.
+        Dim hit As HitTestInfo = HitTest(e.X, e.Y)
+        If ModifierKeys = Keys.None And hit.Type = DataGridViewHitTestType.Cell Then
+            ClearSelection()
+            Rows(hit.RowIndex).Cells(hit.ColumnIndex).Selected = True
+        End If
+        MyBase.OnMouseDown(e)
+    End Sub
+
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
         ' Enter ends the edit and keeps the current cell.
         If keyData = Keys.Enter Then
             Return EndEdit()
+        End If
+        ' Mono's Escape cancels the edit without CellEndEdit and leaves the focus on the hidden editing box.
+        If keyData = Keys.Escape And IsCurrentCellInEditMode Then
+            CancelEdit()
+            OnCellEndEdit(New DataGridViewCellEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex))
+            Focus()
+            Return True
         End If
 
         If keyData = Keys.Tab Or keyData = (Keys.Tab Or Keys.Shift) Then

@@ -92,6 +92,58 @@ Public Class TablesTests
         Assert.Equal("21.5", grid.Item(6, 7).Value)
     End Sub
 
+    Private Shared Sub Press(ByVal grid As DataGridView, ByVal key As Keys)
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {key})
+    End Sub
+
+    ''' <summary>
+    ''' The fuel table's grid (MyDataGridView) and the factor grid (MyOtherDataGridView) of a
+    ''' compensation window, both open for editing.
+    ''' </summary>
+    Private Function EditableGrids(ByVal comp As frmCompA) As DataGridView()
+        Assert.True(ecu.Connect())
+        main.frmFuelGrid.SetupWindow()
+        comp.SetupWindow()
+        CType(comp.Controls(3), CheckBox).Checked = True
+        Return {main.frmFuelGrid.Grid, comp.Controls(0).Controls(0)}
+    End Function
+
+    <Fact>
+    Public Sub AClickOnTheCurrentCellOfASelectedBlockEditsThatCellAlone()
+        Dim comp As New frmCompA(1)
+        For Each grid In EditableGrids(comp)
+            grid.Focus()
+            grid.CurrentCell = grid.Item(3, 2)
+            grid.Item(2, 1).Selected = True
+            Dim blockCell = grid.Item(2, 1).Value, clickedCell = grid.Item(3, 2).Value
+            Dim bounds = grid.GetCellDisplayRectangle(3, 2, False)
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, bounds.X + 5, bounds.Y + 5, 0)})
+            grid.EditingControl.Text = "3"
+            Press(grid, Keys.Enter)
+            Assert.NotEqual(clickedCell, grid.Item(3, 2).Value)
+            Assert.Equal(blockCell, grid.Item(2, 1).Value)
+        Next
+        comp.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub EscapeOnAnEditedCellGivesItsValueAndColourBackAndTheGridTakesKeysAgain()
+        Dim comp As New frmCompA(1)
+        For Each grid In EditableGrids(comp)
+            grid.Focus()
+            grid.CurrentCell = grid.Item(4, 3)
+            Dim value = grid.CurrentCell.Value, colour = grid.CurrentCell.Style.BackColor
+            grid.BeginEdit(True)
+            grid.EditingControl.Text = "2"
+            Press(grid, Keys.Escape)
+            Assert.False(grid.IsCurrentCellInEditMode)
+            Assert.Equal(value, grid.CurrentCell.Value)
+            Assert.Equal(colour, grid.CurrentCell.Style.BackColor)
+            Assert.True(grid.Focused)
+        Next
+        comp.Dispose()
+    End Sub
+
     <Fact>
     Public Sub TheStartPlacesTheMainWindowFromItsSlot()
         Assert.Equal(New Rectangle(saveWindow(0).left, saveWindow(0).top, saveWindow(0).width, saveWindow(0).height), main.Bounds)
