@@ -82,7 +82,7 @@ Public Class TablesTests
         grid.CurrentCell = grid.Item(6, 7)
         grid.BeginEdit(True)
         grid.EditingControl.Text = "21.5"
-        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {Keys.Enter})
+        Press(grid, Keys.Enter)
         Assert.False(grid.IsCurrentCellInEditMode)
         Assert.Same(grid.Item(6, 7), grid.CurrentCell)
         Dim written = arrayData.ignition.raw(6, 7)
