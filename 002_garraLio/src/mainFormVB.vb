@@ -76,6 +76,16 @@ Partial Public Class frmMain
         e.Cancel = False
     End Sub
 
+    ' Mono puts a child that is shown again or activated first among the MDI client's controls
+    ' without lifting its window, so its BringToFront does nothing; a move to the back and then to
+    ' the front lifts it.
+    Private Sub frmMain_MdiChildActivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MdiChildActivate
+        If ActiveMdiChild IsNot Nothing Then
+            ActiveMdiChild.SendToBack()
+            ActiveMdiChild.BringToFront()
+        End If
+    End Sub
+
 #Region "menu Handlers"
 
     Private Sub openExtra()

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The fuel, ignition and target lambda tables through frmMain and its windows, against the ECU
 ''' stand-in: toolbar maths on a selected block, the 3D plot that follows it, CSV export and import,
-''' and the long term factor window. Needs a display (Xvfb); a timer answers each message box
+''' the long term factor window, and a window its menu opens coming up over the others (read from
+''' the X server's stacking). Needs a display (Xvfb); a timer answers each message box
 ''' (Yes, or Direct when it asks how to search for the ECU) and keeps its text.
 ''' </summary>
 <Collection("ecu")>
@@ -30,6 +31,39 @@ Public Class TablesTests
     Public Sub Dispose() Implements IDisposable.Dispose
         answer.Stop()
     End Sub
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+    Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef count As Integer) As Integer
+
+    ' The X windows from the screen's root down to the given one.
+    Private Function Chain(ByVal display As IntPtr, ByVal window As IntPtr) As List(Of IntPtr)
+        Dim result As New List(Of IntPtr)
+        Dim root, parent, children As IntPtr, count As Integer
+        Do
+            result.Insert(0, window)
+            XQueryTree(display, window, root, parent, children, count)
+            window = parent
+        Loop Until window = IntPtr.Zero
+        Return result
+    End Function
+
+    ' True when a's window stands over b's on the screen: X lists siblings from the bottom up.
+    Private Function StandsOver(ByVal a As Form, ByVal b As Form) As Boolean
+        Application.DoEvents()
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim chainA = Chain(display, a.Handle), chainB = Chain(display, b.Handle)
+        Dim i As Integer = 0
+        While chainA(i) = chainB(i)
+            i += 1
+        End While
+        Dim root, parent, children As IntPtr, count As Integer
+        XQueryTree(display, chainA(i - 1), root, parent, children, count)
+        Dim stack(count - 1) As IntPtr
+        Runtime.InteropServices.Marshal.Copy(children, stack, 0, count)
+        XCloseDisplay(display)
+        Return Array.IndexOf(stack, chainA(i)) > Array.IndexOf(stack, chainB(i))
+    End Function
 
     Private Function Picture(ByVal f As Form) As Byte()
         Using bmp As New Bitmap(f.Width, f.Height), ms As New MemoryStream()
@@ -212,5 +246,18 @@ Public Class TablesTests
             Next
         Next
         Assert.Equal("100.0", window.Grid.Item(0, 0).Value)
+    End Sub
+
+    <Fact>
+    Public Sub AWindowOpenedFromItsMenuStandsOverTheOthers()
+        Assert.True(ecu.Connect())
+        main.MenuFuel.PerformClick()
+        main.menuCFcomp.PerformClick()
+        main.frmCompArray(1).Close()
+        main.menuCFcomp.PerformClick()
+        Assert.True(StandsOver(main.frmCompArray(1), main.frmFuelGrid))
+        main.menuPwm1.PerformClick()
+        main.MenuFuel.PerformClick()
+        Assert.True(StandsOver(main.frmFuelGrid, main.frmPwmArray(0)))
     End Sub
 End Class
