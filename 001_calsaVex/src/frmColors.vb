@@ -224,6 +224,8 @@ Public Class frmColors
                 myPanel(i).BackColor = tmp.Color
             End If
         End If
+        tmp.Dispose()
+        dlg.Dispose()
 
     End Sub
 
