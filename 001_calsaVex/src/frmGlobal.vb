@@ -47,6 +47,9 @@ Module frmGlobal
     Public Const PLOT_TYPE_CROSS As Integer = 2
     Public Const PLOT_TYPE_OVERLAY As Integer = 3
 
+    ' a line keeps its last ten zoom ranges for zoom previous
+    Public Const ZOOM_HISTORY_LENGTH As Integer = 10
+
     'color constants
     Public Const CURSOR_A_COLOR_INDEX As Integer = 0
     Public Const CURSOR_B_COLOR_INDEX As Integer = 1
@@ -303,6 +306,8 @@ Module frmGlobal
                 thisLine.yFormat = rawData(fileIndex(k)).format(columnIndex(k))
                 ReDim thisLine.xScreen(lastIndex)
                 ReDim thisLine.yScreen(lastIndex)
+                ReDim thisLine.xStartIndexPrevious(ZOOM_HISTORY_LENGTH - 1)
+                ReDim thisLine.xEndIndexPrevious(ZOOM_HISTORY_LENGTH - 1)
                 thisLine.xStartIndex = 0
                 thisLine.xEndIndex = lastIndex
                 thisLine.yLabel = rawData(fileIndex(k)).name(columnIndex(k))

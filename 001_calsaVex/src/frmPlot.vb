@@ -455,7 +455,7 @@ Public Class frmPlot
         xMin = MinValue(xData, indexStart, indexEnd, iFound) 'return smallest value in xData
         xMax = MaxValue(xData, indexStart, indexEnd, iFound) 'return largest value in xData
         offset = (xMax - xMin) * 0.02
-        If offset = 0 Then offset = 0.02 * xMax
+        If offset = 0 Then offset = Math.Abs(0.02 * xMax)
         xMax = xMax + offset
         xMin = xMin - offset
         If xMin = xMax Then
@@ -776,6 +776,7 @@ Public Class frmPlot
                             e.DrawLine(windowPen, printerOffsetX + figure.Axis(axisIndex).lines(lineIndex).xScreen(tStartIndex), printerOffsetY + figure.Axis(axisIndex).lines(lineIndex).yScreen(tStartIndex), printerOffsetX + figure.Axis(axisIndex).lines(lineIndex).xScreen(tStartIndex + 1), printerOffsetY + figure.Axis(axisIndex).lines(lineIndex).yScreen(tStartIndex + 1))    ' draw the graph as raster
                         Next
                     End If
+                    windowPen.Dispose()
                 Next
                 stringFormatLeft.Alignment = StringAlignment.Far
                 stringFormatLeft.LineAlignment = StringAlignment.Center
@@ -830,6 +831,7 @@ Public Class frmPlot
                         e.DrawString(figure.Axis(axisIndex).lines(lineIndex).fileName, Font, cursorBrush, printerOffsetX + txLabel, yOffset)
                         stringSize = e.MeasureString(figure.Axis(axisIndex).lines(lineIndex).fileName, Font)
                         txLabel = txLabel + stringSize.Width + 10
+                        cursorBrush.Dispose()
                     Next
                 Else
                     ' put label in the middle of the frame for yLabel
@@ -862,6 +864,7 @@ Public Class frmPlot
                         ' Cursor lines and the triangle are drawn only while the cursor lies
                         ' inside the frame.
                         If figure.Axis(axisIndex).cursor(cursorIndex).xScreen >= figure.Axis(axisIndex).left And figure.Axis(axisIndex).cursor(cursorIndex).xScreen <= figure.Axis(axisIndex).left + figure.Axis(axisIndex).width Then e.DrawLine(DrawPen, printerOffsetX + figure.Axis(axisIndex).cursor(cursorIndex).xScreen, printerOffsetY + t, printerOffsetX + figure.Axis(axisIndex).cursor(cursorIndex).xScreen, printerOffsetY + b)
+                        DrawPen.Dispose()
                     Next
 
                     ' draw cursor triangle
@@ -872,6 +875,7 @@ Public Class frmPlot
                     Dim cursor3 As Point = New Point(CInt(printerOffsetX + figure.Axis(axisIndex).cursor(cursorIndex).xScreen + 3), CInt(printerOffsetY + t - 6))
                     point1 = New Point(2) {cursor1, cursor2, cursor3}
                     If figure.Axis(axisIndex).cursor(cursorIndex).xScreen >= figure.Axis(axisIndex).left And figure.Axis(axisIndex).cursor(cursorIndex).xScreen <= figure.Axis(axisIndex).left + figure.Axis(axisIndex).width Then e.FillPolygon(triangleBrush, point1)
+                    triangleBrush.Dispose()
 
                     ' print position below A or B of the CH depressed
                     stringSize = e.MeasureString("X", Font)
@@ -898,6 +902,7 @@ Public Class frmPlot
                         End If
                         dimLines1 = UBound(figure.Axis(axisIndex).lines)
                         For lineIndex = 0 To dimLines1
+                            cursorBrush.Dispose()
                             cursorBrush = New SolidBrush(figure.Axis(axisIndex).lines(lineIndex).LineColor)
                             If figure.Axis(axisIndex).cursor(cursorIndex).validData(lineIndex) Then
                                 label = " (L" & lineIndex + 1 & ")  " & Format(figure.Axis(axisIndex).cursor(cursorIndex).yData(lineIndex), figure.Axis(axisIndex).lines(lineIndex).yFormat)
@@ -909,6 +914,7 @@ Public Class frmPlot
                                 tb = tb + 1
                             End If
                         Next
+                        cursorBrush.Dispose()
                         tb = tb + 0.5
                     Next
                 End If
@@ -921,6 +927,7 @@ Public Class frmPlot
                 ' compute left and rights and verticle heights 
                 Dim theBrush As New Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.Percent50, positionBoxColorA, positionBoxColorB)
                 e.FillRectangle(theBrush, printerOffsetX + windowHstart, printerOffsetY + windowVstart, windowW, windowH)
+                theBrush.Dispose()
 
                 ' draw the time window rectangle (or filled rectangle)
                 axisIndex = 0 ' plot A
@@ -937,15 +944,19 @@ Public Class frmPlot
                 p1 = (figure.Axis(axisIndex).cursor(0).xData(lineIndex) - xMinAll) / (xMaxAll - xMinAll) * windowW + windowHstart
                 windowPen = New Pen(figure.Axis(axisIndex).cursor(0).lineColor, 1)
                 e.DrawLine(windowPen, printerOffsetX + p1, printerOffsetY + windowVstart, printerOffsetX + p1, printerOffsetY + windowH)
+                windowPen.Dispose()
                 lineIndex = figure.Axis(axisIndex).cursor(1).indexOfLineUsed
                 p1 = (figure.Axis(axisIndex).cursor(1).xData(lineIndex) - xMinAll) / (xMaxAll - xMinAll) * windowW + windowHstart
                 windowPen = New Pen(figure.Axis(axisIndex).cursor(1).lineColor, 1)
                 e.DrawLine(windowPen, printerOffsetX + p1, printerOffsetY + windowVstart, printerOffsetX + p1, printerOffsetY + windowH)
+                windowPen.Dispose()
             End If
 
             ResumeLayout()
             frmMain.Cursor = Cursors.Default
         End If
+        stringFormatLeft.Dispose()
+        stringFormatCenter.Dispose()
     End Sub
 
     ''' <summary>
@@ -1185,6 +1196,7 @@ Public Class frmPlot
                         figure.Axis(axisIndex).cursor(j).xScreen = figure.Axis(axisIndex).left + (figure.Axis(axisIndex).cursor(j).xData(figure.Axis(axisIndex).cursor(j).indexOfLineUsed) - figure.Axis(axisIndex).xMin) * figure.Axis(axisIndex).width / (figure.Axis(axisIndex).xMax - figure.Axis(axisIndex).xMin)
                     Next
                 Next
+                cursorSetupFlag = CURSOR_SETUP_DO_NOT_MOVE
             End If
             Refresh()
         End If
@@ -1341,6 +1353,7 @@ Public Class frmPlot
                 ' This redraws every axis, not only axis i, since reDrawWithNewMaxMin loops over
                 ' all of them.
                 reDrawWithNewMaxMin(xMinNew, xMaxNew, CURSOR_SETUP_DO_NOT_MOVE)
+                Exit For
             End If
         Next
     End Sub
@@ -1409,6 +1422,20 @@ Public Class frmPlot
 
         Select Case direction
             Case ZOOM_IN
+                For axisIndex = 0 To UBound(figure.Axis)
+                    For lineIndex = 0 To UBound(figure.Axis(axisIndex).lines)
+                        index2 = UBound(figure.Axis(axisIndex).lines(lineIndex).xStartIndexPrevious)
+                        For index = index2 To 1 Step -1
+                            figure.Axis(axisIndex).lines(lineIndex).xStartIndexPrevious(index) = figure.Axis(axisIndex).lines(lineIndex).xStartIndexPrevious(index - 1)
+                            figure.Axis(axisIndex).lines(lineIndex).xEndIndexPrevious(index) = figure.Axis(axisIndex).lines(lineIndex).xEndIndexPrevious(index - 1)
+                        Next
+                        figure.Axis(axisIndex).lines(lineIndex).xStartIndexPrevious(0) = figure.Axis(axisIndex).lines(lineIndex).xStartIndex
+                        figure.Axis(axisIndex).lines(lineIndex).xEndIndexPrevious(0) = figure.Axis(axisIndex).lines(lineIndex).xEndIndex
+                        If figure.Axis(axisIndex).lines(lineIndex).zoomPreviousIndex < index2 Then
+                            figure.Axis(axisIndex).lines(lineIndex).zoomPreviousIndex = figure.Axis(axisIndex).lines(lineIndex).zoomPreviousIndex + 1
+                        End If
+                    Next
+                Next
                 zoomIn()
             Case 99
                 stopFlag = True ' don't allow a spread of the samples to to be any smaller than the previous smallest
@@ -1663,6 +1690,7 @@ Public Class frmPlot
         bmp = New Bitmap(screenSize.Width, screenSize.Height, Drawing.Imaging.PixelFormat.Format32bppArgb)
         Grp = Graphics.FromImage(bmp)
         Grp.CopyFromScreen(screenSize.Top, screenSize.Left, 0, 0, screenSize.Size, CopyPixelOperation.SourceCopy)
+        Grp.Dispose()
         My.Computer.Clipboard.SetImage(bmp)
     End Sub
 
