@@ -778,6 +778,8 @@ Public Class frm3dPlot
                         End If
                         e.FillEllipse(mybrush, x1 - maxPoint, y1 - maxPoint, 2.0! * maxPoint, 2.0! * maxPoint)
                 End Select
+                If mybrush IsNot Nothing Then mybrush.Dispose()
+                mybrush = Nothing
             Next j
         Next i
 
@@ -899,6 +901,12 @@ Public Class frm3dPlot
             Case Else : Debug.Print("fix this")
         End Select
 
+        penRed.Dispose()
+        penGreen.Dispose()
+        penCyan.Dispose()
+        penBlue.Dispose()
+        penSurface.Dispose()
+
     End Sub
 
 
@@ -987,25 +995,25 @@ Public Class frm3dPlot
 
         Select Case dataTypeFlag
             Case FUEL_TYPE
-                Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                 Label1.Text = "Fuel Table"
                 WindowNumber = frm3dFuelPlotWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
             Case IGNITION_TYPE
-                Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                 Label1.Text = "Ignition Table"
                 WindowNumber = frm3dIgnitionPlotWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
             Case LAMBDA_CORRECTION_TYPE
-                Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                 Label1.Text = "Long Term Factor Table"
                 WindowNumber = frm3dLambdaCorrectionWindowNumber
                 Label2.Text = "RPM"
                 Label3.Text = "Load"
             Case LAMBDA_DESIRED_TYPE
-                Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                 Label1.Text = "Target Lambda Table"
                 WindowNumber = frm3dLambdaDesiredWindowNumber
                 Label2.Text = "RPM"
@@ -1017,29 +1025,29 @@ Public Class frm3dPlot
                 Select Case windowWithFocus
                     Case frmPwm0WindowNumber To frmPwm7WindowNumber
                         i = windowWithFocus - frmPwm0WindowNumber
-                        Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                        SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                         Label1.Text = "PWM Table #" & i + 1
                         ' Label2 names the green x axis, which LoadTheData fills from yArray; that
                         ' is why yType is used here.
                         Label2.Text = pwmTypeArray(engineData.pwm(i).yType)
                         Label3.Text = pwmTypeArray(engineData.pwm(i).xType)
                     Case frmCompA0WindowNumber
-                        Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                        SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                         Label1.Text = "Air Temp Comp Fuel"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
                     Case frmCompA1WindowNumber
-                        Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                        SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                         Label1.Text = "Coolant Temp Comp Fuel"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
                     Case frmCompA2WindowNumber
-                        Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                        SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                         Label1.Text = "Air Temp Comp Ign"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
                     Case frmCompA3WindowNumber
-                        Label1.Font = New Font("Arial", fontSize12, FontStyle.Regular)
+                        SetLabel1Font(New Font("Arial", fontSize12, FontStyle.Regular))
                         Label1.Text = "Coolant Temp Comp Ign"
                         Label3.Text = "Load"
                         Label2.Text = "Temp"
@@ -1047,6 +1055,16 @@ Public Class frm3dPlot
             Case Else : MsgBox("unknown frm3dPlot type")
 
         End Select
+    End Sub
+
+    Private Sub SetLabel1Font(ByVal newFont As Font)
+        Dim oldFont As Font = Label1.Font
+        Label1.Font = newFont
+        If Label1.Font IsNot newFont Then
+            newFont.Dispose()
+        ElseIf oldFont IsNot Me.Font Then
+            oldFont.Dispose()
+        End If
     End Sub
 
 
