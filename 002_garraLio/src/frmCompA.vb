@@ -818,7 +818,11 @@ Public Class frmCompA
         Try
             value = loadGrid.Item(0, e.RowIndex).Value
         Catch
-            value = engineData.comp(myIndex).loadArray(e.RowIndex)
+            If engineData.loadType = LOAD_TYPE_MAP Then
+                value = EcuUnitsToPressure(engineData.comp(myIndex).loadArray(e.RowIndex))
+            Else
+                value = EcuUnitsToPercent(engineData.comp(myIndex).loadArray(e.RowIndex))
+            End If
         End Try
         ' Every row of the selection gets the same typed value. A strictly decreasing axis cannot
         ' hold a repeated value, so at most one of these rows is stored. Each refused row raises
@@ -844,7 +848,7 @@ Public Class frmCompA
         Try
             value = tempGrid.Item(e.ColumnIndex, 0).Value
         Catch
-            value = engineData.comp(myIndex).tempArray(e.ColumnIndex)
+            value = EcuUnitsToTemperature(engineData.comp(myIndex).tempArray(e.ColumnIndex))
         End Try
         ' As on the load axis, at most one column can take the repeated value. Each refused column
         ' shows a message and keeps its stored value.
