@@ -386,7 +386,7 @@ Public Class frmDataAcquisition
                 Case frmGlobal.DATA_ACQ_START_CONDITION_ANALOG_1 To frmGlobal.DATA_ACQ_START_CONDITION_ANALOG_7
                     frmGlobal.engineData.dataAcqStartValue = CType(frmGlobal.VoltsToEcuUnits(3, 5), Short)
                 Case frmGlobal.DATA_ACQ_START_CONDITION_ANALOG_8
-                    frmGlobal.engineData.dataAcqStartValue = CType(frmGlobal.VoltsToEcuUnits(8, 5), Short)
+                    frmGlobal.engineData.dataAcqStartValue = CType(frmGlobal.VoltsToEcuUnits(8, 22), Short)
                 Case frmGlobal.DATA_ACQ_START_CONDITION_FREQ_1 To frmGlobal.DATA_ACQ_START_CONDITION_FREQ_4
                     frmGlobal.engineData.dataAcqStartValue = 100
                 Case Else
@@ -862,6 +862,7 @@ Public Class frmDataAcquisition
                             End If
                         End If
                         If (writeFileFlag = True) Then
+                            Try
                             Using sw As New StreamWriter(fileName)
                                 startPage = frmGlobal.dataAcquisitionFileStart(List.SelectedIndices.Item(cnt))
                                 endPage = frmGlobal.dataAcquisitionFileEnd(List.SelectedIndices.Item(cnt))
@@ -923,6 +924,13 @@ Public Class frmDataAcquisition
                                 End While
                                 sw.Close()
                             End Using
+                            Catch ex As IOException
+                                newFileFlag = True
+                                frmMain.myMsgBox("File " & fileName & " could not be written!", myMsgBoxType.Critical)
+                            Catch ex As UnauthorizedAccessException
+                                newFileFlag = True
+                                frmMain.myMsgBox("File " & fileName & " could not be written!", myMsgBoxType.Critical)
+                            End Try
                         End If
                     Next
                     frmMain.Cursor = Cursors.Default
