@@ -111,7 +111,6 @@ Partial Module frmEthernet
         DecodeUserOutputs()
 
         'zero one
-        decodeOtherStuff()
         'zero word
         '64, 65   (map)
         frmGlobal.realTimeData.map.raw = CSng((receiveBytes(64) * 256 + receiveBytes(65)) / 64)
@@ -144,6 +143,7 @@ Partial Module frmEthernet
         ' 92,93   not defined
         '94, 95 (temp)
         frmGlobal.realTimeData.systemTemperature.raw = CSng(((receiveBytes(94) * 256.0 + receiveBytes(95)) / 64))
+        decodeOtherStuff()
         '96
         frmGlobal.realTimeData.digitalInput(0) = receiveBytes(96)
         '97
