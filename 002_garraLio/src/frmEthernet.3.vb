@@ -281,10 +281,10 @@ Partial Module frmEthernet
                     engineData.extraArray(index) = udpData(index + 4)
                 Next
                 dataValid = True
-            End If
 
-            'Decode extra array
-            decodeExtraArray()
+                'Decode extra array
+                decodeExtraArray()
+            End If
         End If
 
         Return dataValid
