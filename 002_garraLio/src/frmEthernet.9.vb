@@ -438,6 +438,7 @@ Partial Module frmEthernet
                 byteResponse = SendUdpData(byteData, -1)
                 DataAcqStartStop = CheckForOK(byteResponse)
             End If
+        Else
             DataAcqStartStop = True
         End If
 
