@@ -96,6 +96,16 @@ Public Class frmEthernetSetup
 
         Dim i, j As Integer
 
+        ' controls from an earlier call are released before new ones are built
+        If timeOutCombo IsNot Nothing Then
+            RemoveHandler timeOutCombo.SelectedIndexChanged, AddressOf timeOutComboSelectedIndexChanged
+            timeOutCombo.Dispose()
+            timeOutLabel.Dispose()
+            Dim oldFont As Font = myLabel.Font
+            myLabel.Dispose()
+            oldFont.Dispose()
+        End If
+
         ' timeout
         timeOutCombo = New MyComboBox
         Me.Controls.Add(timeOutCombo)
