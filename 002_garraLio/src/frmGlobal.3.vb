@@ -629,9 +629,13 @@ Partial Module frmGlobal
 
         'percent in units of percent times 10
         If percent > 6000 Then
-            ' 6000 * 10 = 60000 keeps the result inside UShort. Only the upper end is clamped
-            ' here.
+            ' 6000 * 10 = 60000 keeps the result inside UShort. Negative values are clamped to 0
+            ' below.
             percent = 6000
+        End If
+
+        If percent < 0 Then
+            percent = 0
         End If
 
         PercentToEcuUnits = CUShort(percent * 10)
