@@ -707,7 +707,9 @@ Public Class frmGrid
 
         e.Graphics.TranslateTransform(0, sz.Width)
         e.Graphics.RotateTransform(-90)
-        e.Graphics.DrawString(LoadTypeString, Label1.Font, New SolidBrush(ForeColor), 0, 0)
+        Using textBrush As New SolidBrush(ForeColor)
+            e.Graphics.DrawString(LoadTypeString, Label1.Font, textBrush, 0, 0)
+        End Using
 
     End Sub
 
@@ -927,13 +929,20 @@ Public Class frmGrid
         Dim row As Integer, col As Integer, cellCount As Integer
 
         ' This flag is set by the Smart menu handlers. The next call returns the live lookup block
-        ' (the red cells) instead of the selection, then clears the flag so it applies once. It
-        ' uses the shared lookup indices.
+        ' (the red cells) instead of the selection, then clears the flag so it applies once. The
+        ' fuel window uses the fuel-specific lookup indices, as updateCursor does.
         If smartAddFlag Then
-            selectedRowMin = realTimeData.lookupLoad1
-            selectedRowMax = realTimeData.lookupLoad2
-            selectedColMin = realTimeData.lookupRpm1
-            selectedColMax = realTimeData.lookupRpm2
+            If arrayIndex = FUEL_ARRAY_INDEX Then
+                selectedRowMin = realTimeData.lookupLoad1Fuel
+                selectedRowMax = realTimeData.lookupLoad2Fuel
+                selectedColMin = realTimeData.lookupRpm1Fuel
+                selectedColMax = realTimeData.lookupRpm2Fuel
+            Else
+                selectedRowMin = realTimeData.lookupLoad1
+                selectedRowMax = realTimeData.lookupLoad2
+                selectedColMin = realTimeData.lookupRpm1
+                selectedColMax = realTimeData.lookupRpm2
+            End If
             smartAddFlag = False
             FindMaxMinSelectedRegion = True
             Exit Function
@@ -1378,29 +1387,32 @@ Public Class frmGrid
         Dim colIndex As Integer = selectedColMin
         dgv.ClearSelection()
 
-        For rowIteration = 0 To myGrids.Length - 1
-            ' Split row on tab characters
-            myColumns = myGrids(rowIteration).Split(columns)
+        Try
+            For rowIteration = 0 To myGrids.Length - 1
+                ' Split row on tab characters
+                myColumns = myGrids(rowIteration).Split(columns)
 
-            For colIteration = 0 To myColumns.Length - 1
-                ' Fields past the last column or row are dropped, not wrapped.
-                If Not dgv.ColumnCount - 1 < colIndex + colIteration Then
-                    If rowIndex + rowIteration < dgv.RowCount Then
-                        ' The text converts to Single implicitly. A non-numeric field throws,
-                        ' leaving the cells before it changed locally but not sent to the unit.
-                        AdjustArray(myColumns(colIteration), colIndex + colIteration, rowIndex + rowIteration)
-                        ' The pasted cells become the selection, so ModifyGrid below covers
-                        ' exactly them.
-                        dgv.Rows(rowIndex + rowIteration).Cells(colIndex + colIteration).Selected = True
+                For colIteration = 0 To myColumns.Length - 1
+                    ' Fields past the last column or row are dropped, not wrapped.
+                    If Not dgv.ColumnCount - 1 < colIndex + colIteration Then
+                        If rowIndex + rowIteration < dgv.RowCount Then
+                            ' The text converts to Single. A non-numeric field throws; the cells
+                            ' before it are still stored and sent by ModifyGrid below.
+                            dgv.Rows(rowIndex + rowIteration).Cells(colIndex + colIteration).Value = CSng(myColumns(colIteration))
+                            ' The pasted cells become the selection, so ModifyGrid below covers
+                            ' exactly them.
+                            dgv.Rows(rowIndex + rowIteration).Cells(colIndex + colIteration).Selected = True
+                        End If
                     End If
-                End If
+                Next
+
             Next
-
-        Next
-
-        ' This is an identity operation (x * 1 + 0). The values are already stored, so the call
-        ' only takes an undo snapshot, sends the rectangle to the unit and refreshes the 3D plot.
-        ModifyGrid(0, 1)
+        Finally
+            ' This is an identity operation (x * 1 + 0). The pasted values are only in the grid
+            ' cells, so the call takes an undo snapshot, stores them, sends the rectangle to the
+            ' unit and refreshes the 3D plot.
+            ModifyGrid(0, 1)
+        End Try
 
     End Sub
 #End Region
