@@ -525,7 +525,7 @@ Public Class frmLambda
 
         With myText(frmGlobal.LAMBDA_MIN_RPM)
             .myMinValue = 0
-            .myMaxValue = 36000
+            .myMaxValue = Short.MaxValue
             .myFormat = "F0"
             .myValue = frmGlobal.engineData.lambdaMinRpm
             .Text = .myValue.ToString(.myFormat)
@@ -534,7 +534,7 @@ Public Class frmLambda
 
         With myText(frmGlobal.LAMBDA_MAX_RPM)
             .myMinValue = 0
-            .myMaxValue = 36000
+            .myMaxValue = Short.MaxValue
             .myFormat = "F0"
             .myValue = frmGlobal.engineData.lambdaMaxRpm
             .Text = .myValue.ToString(.myFormat)
