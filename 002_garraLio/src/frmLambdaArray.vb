@@ -280,7 +280,9 @@ Public Class frmLambdaArray
         ' to top inside the box.
         e.Graphics.TranslateTransform(0, size.Width)
         e.Graphics.RotateTransform(-90.0!)
-        e.Graphics.DrawString(label, Label1.Font, New SolidBrush(Me.ForeColor), 0, 0)
+        Using labelBrush As New SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(label, Label1.Font, labelBrush, 0, 0)
+        End Using
     End Sub
 
     Private Sub ReloadButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReloadButton.Click
@@ -300,6 +302,7 @@ Public Class frmLambdaArray
                 success = frmEthernet.ReadAfrCorrectionArray
                 If success = True Then
                     LoadData()
+                    HighlightGrid(cursorCurrent, False)
                 End If
             End If
         End If
@@ -337,6 +340,7 @@ Public Class frmLambdaArray
                         success = frmEthernet.ReadFuelArray
                         If success = True Then
                             LoadData()
+                            HighlightGrid(cursorCurrent, False)
                             If frmMain.frmFuelGrid.Visible = True Then
                                 frmMain.frmFuelGrid.LoadData()
                             End If
