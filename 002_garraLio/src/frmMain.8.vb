@@ -153,10 +153,9 @@ Partial Public Class frmMain
                singleByte = bReader.ReadByte
                frmGlobal.engineData.tpsSensorMaxVolts = bReader.ReadUInt16
                frmGlobal.engineData.tpsSensorMinVolts = bReader.ReadUInt16
-               ' The angle is stored unsigned but held as Short. CShort raises an overflow for
-               ' values above 32767 when integer overflow checks are on, and that ends in the
-               ' Catch below.
-               frmGlobal.engineData.triggerReferenceAngle = CShort(bReader.ReadUInt16)
+               ' The angle is stored unsigned but held as Short, so its two bytes are read
+               ' directly as a signed value.
+               frmGlobal.engineData.triggerReferenceAngle = bReader.ReadInt16
                frmGlobal.engineData.minOpenTime = bReader.ReadUInt16
                frmGlobal.engineData.peakCurrent = bReader.ReadUInt16
                frmGlobal.engineData.holdCurrent = bReader.ReadUInt16
