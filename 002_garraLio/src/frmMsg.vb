@@ -71,6 +71,7 @@ Public Class frmMsg
         Label1.Font = SystemFonts.MessageBoxFont
         Label1.Text = myMessageString
         myMessageSize = g.MeasureString(myMessageString, Label1.Font)
+        g.Dispose()
         buttonGap = 20
         messageGap = 10
 
