@@ -946,6 +946,11 @@ Public Class frmOutputDiagnostics
         ' setEnable, not here.
         frmGlobal.diagnosticDisableInjector = CByte(frmGlobal.diagnosticDisableInjector Xor bitMask)
 
+        frmGlobal.diagnosticFireCoil = 0
+        frmGlobal.diagnosticFireInjector = 0
+        frmGlobal.diagnosticFireDigital1 = 0
+        frmGlobal.diagnosticFireDigital2 = 0
+
         frmEthernet.WriteDiagnosticOutputs()
 
     End Sub
@@ -959,6 +964,11 @@ Public Class frmOutputDiagnostics
         bitMask = CByte(Pow(2, CDbl(index)))
 
         frmGlobal.diagnosticDisableCoil = CByte(frmGlobal.diagnosticDisableCoil Xor bitMask)
+
+        frmGlobal.diagnosticFireCoil = 0
+        frmGlobal.diagnosticFireInjector = 0
+        frmGlobal.diagnosticFireDigital1 = 0
+        frmGlobal.diagnosticFireDigital2 = 0
 
         frmEthernet.WriteDiagnosticOutputs()
 
