@@ -544,6 +544,30 @@ Public Class frmPwm
 
     End Function
 
+    ''' <summary>
+    ''' This returns a stored breakpoint in display units for its type, without rounding.
+    ''' </summary>
+    Private Function ecuDataToDisplayValue(ByVal data As Short, ByVal dataType As Byte) As Single
+
+        Select Case dataType
+            Case PWM_TYPE_BATTERY_VOLT
+                Return data / 100.0
+            Case PWM_TYPE_TPS
+                Return EcuUnitsToPercent(data)
+            Case PWM_TYPE_MAP
+                Return EcuUnitsToPressure(data)
+            Case PWM_TYPE_AIR_TEMP, PWM_TYPE_WATER_TEMP, PWM_TYPE_USER_1_TEMP, PWM_TYPE_USER_2_TEMP
+                Return EcuUnitsToTemperature(data)
+            Case PWM_TYPE_ANALOG_1 To PWM_TYPE_ANALOG_8
+                Return EcuUnitsToVolts(data)
+            Case PWM_TYPE_FREQ_1 To PWM_TYPE_FREQ_4
+                Return EcuUnitsToFrequency(data)
+            Case Else
+                Return data
+        End Select
+
+    End Function
+
     Private Sub pwmEnableCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim newEnable As Byte
@@ -1062,7 +1086,7 @@ Public Class frmPwm
         Try
             pwm = xGrid(0, e.RowIndex).Value
         Catch
-            pwm = engineData.pwm(myIndex).xArray(e.RowIndex)
+            pwm = ecuDataToDisplayValue(engineData.pwm(myIndex).xArray(e.RowIndex), engineData.pwm(myIndex).xType)
         End Try
 
         me_yType = engineData.pwm(myIndex).xType
@@ -1070,7 +1094,7 @@ Public Class frmPwm
         ' Each row is checked against its own neighbours, without the override.
         For rows = selectedRowMin To selectedRowMax
             adjustPwmXYArray(pwm, rows, True)
-            xGrid(0, rows).Value = decodeEcuData(engineData.pwm(myIndex).xArray(e.RowIndex), me_yType)
+            xGrid(0, rows).Value = decodeEcuData(engineData.pwm(myIndex).xArray(rows), me_yType)
         Next
 
         flag = WritePwm(myIndex)
@@ -1102,14 +1126,14 @@ Public Class frmPwm
         Try
             pwm = yGrid(e.ColumnIndex, 0).Value
         Catch
-            pwm = engineData.pwm(myIndex).yArray(e.ColumnIndex)
+            pwm = ecuDataToDisplayValue(engineData.pwm(myIndex).yArray(e.ColumnIndex), engineData.pwm(myIndex).yType)
         End Try
 
         me_yType = engineData.pwm(myIndex).yType
 
         For cols = selectedColMin To selectedColMax
             adjustPwmXYArray(pwm, cols, False)
-            yGrid(cols, 0).Value = decodeEcuData(engineData.pwm(myIndex).yArray(e.ColumnIndex), me_yType)
+            yGrid(cols, 0).Value = decodeEcuData(engineData.pwm(myIndex).yArray(cols), me_yType)
         Next
 
         Dim flag As Boolean
@@ -1323,7 +1347,7 @@ Public Class frmPwm
             Case PWM_TYPE_ANALOG_7
                 Return VoltsToEcuUnits(realTimeData.userAnalog(6).cal, 5)
             Case PWM_TYPE_ANALOG_8
-                Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 5)
+                Return VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 22)
 
             Case PWM_TYPE_USER_1_TEMP
                 Return TemperatureToEcuUnits(realTimeData.user1Temp.cal)
