@@ -108,9 +108,12 @@ Public Class frmReset
         Dim readCount As Boolean
         Dim errorCount As UShort
         Dim errorFlag As Boolean
+        Dim button3WasEnabled As Boolean
 
         ' The cancel request is cleared so a Cancel from an earlier run does not stop this one.
         cancelFlag = False
+        button3WasEnabled = Button3.Enabled
+        Button3.Enabled = False
         Button4.Visible = True
         fileName = iniDirectory & "dataAcqDump.txt"
         ' Create or Overwrite the file. 
@@ -193,6 +196,7 @@ Public Class frmReset
         End Using
         frmMain.Cursor = Cursors.Default
         Button4.Visible = False
+        Button3.Enabled = button3WasEnabled
         If errorFlag Then
             tempStr = "Data Acquisition Dump - Error!" & vbCrLf & "File: " & fileName
             dumpLabel.Text = tempStr
