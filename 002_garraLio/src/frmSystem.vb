@@ -56,6 +56,7 @@ Partial Public Class frmSystem
         addItem("                  ", " ")
         addItem("dpiX              ", my_Graphics.DpiX)
         addItem("dpiY              ", my_Graphics.DpiY)
+        my_Graphics.Dispose()
     End Sub
 
     Private Sub addItem(ByVal str1 As String, ByVal str2 As String)
