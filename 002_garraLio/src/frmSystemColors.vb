@@ -190,6 +190,7 @@ Public Class frmSystemColors
         Else
             tmpColor = myColor
         End If
+        myColorDialog.Dispose()
 
         If tmpColor <> myColor Then
             Select Case buttonNumber
