@@ -558,7 +558,11 @@ Public Class frmTables
         index = senderGrid.Tag
         Select Case index
             Case 0
-                cellOldValue = frmGlobal.PercentToEcuUnits(arrayData.loadArray(e.ColumnIndex))
+                If EngineData.loadType = 0 Then
+                    cellOldValue = EcuUnitsToPressure(arrayData.loadArray(e.ColumnIndex))
+                Else
+                    cellOldValue = EcuUnitsToPercent(arrayData.loadArray(e.ColumnIndex))
+                End If
             Case 1
                 cellOldValue = arrayData.rpmArray(e.ColumnIndex)
         End Select
@@ -781,6 +785,11 @@ Public Class frmTables
             End Select
         Else
             frmMain.myMsgBox("Values must be increasing", myMsgBoxType.Ok)
+            If EngineData.loadType = 0 Then
+                Grid(index).Item(col, 0).Value = EcuUnitsToPressure(arrayData.loadArray(col))
+            Else
+                Grid(index).Item(col, 0).Value = EcuUnitsToPercent(arrayData.loadArray(col))
+            End If
         End If
     End Sub
 
