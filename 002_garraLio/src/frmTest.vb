@@ -596,7 +596,13 @@ Public Class frmTest
                 okToContinue = False
                 displayText("Injector #" & (index + 1) & ": Average" & myIndex)
             Else
-                count = checkInjector(peakAndHold, index)
+                Try
+                    count = checkInjector(peakAndHold, index)
+                Catch ex As FileNotFoundException
+                    updateSatus(TEST_INJECTOR, STATUS_NO_DATA, index, peakAndHold)
+                    frmMain.Cursor = Cursors.Default
+                    Return False
+                End Try
                 ' A pass allows up to 9 samples outside the stored limits.
                 If count < 10 Then
                     updateSatus(TEST_INJECTOR, STATUS_PASS, index, peakAndHold)
