@@ -363,7 +363,7 @@ Public Class frmTractionControl
 
         For j = 0 To UBound(wheelDistanceText)
             With wheelDistanceText(j)
-                .myValue = 1
+                .myMinValue = 1
                 .myMaxValue = 30000
                 .myFormat = "F1"
                 .myValue = engineData.tcDistance(j) / 10
@@ -460,8 +460,8 @@ Public Class frmTractionControl
 
         Select Case engineData.tcType
             Case TC_TYPE_RATE
-                configLabel(0).Text = "Desired Rate of Change (ft/sec/sec)"
-                output_S_Label(6).Text = "Rate of Change (ft/sec/sec):"
+                output_S_Label(6).Text = "Desired Rate of Change (ft/sec/sec)"
+                output_S_Label(7).Text = "Measured Rate of Change (ft/sec/sec):"
                 configLabel(7).Visible = False
                 configTextBox(7).Visible = False
             Case TC_TYPE_SLIP
@@ -472,8 +472,8 @@ Public Class frmTractionControl
             Case Else
                 output_S_Label(6).Text = "Desired Rate of Change (ft/sec/sec)"
                 output_S_Label(7).Text = "Measured Rate of Change (ft/sec/sec):"
-                configLabel(8).Visible = False
-                configTextBox(8).Visible = False
+                configLabel(7).Visible = False
+                configTextBox(7).Visible = False
         End Select
 
         configLabel(0).Text = "Max Ignition Compensation (deg)"
@@ -710,7 +710,7 @@ Public Class frmTractionControl
         wheelFrame(0).Enabled = wheel1Enable
         wheelFrame(1).Enabled = wheel2Enable
         configFrame.Enabled = wheel1Enable
-        outputFrame.Enabled = wheel1Enable
+        outputFrame.Enabled = tcEnable And wheel1Enable
         setupGridEnables()
 
     End Sub
@@ -919,6 +919,8 @@ Public Class frmTractionControl
             tabFont = New Font(tabCtl.Font, FontStyle.Regular)
         End If
         e.Graphics.DrawString(tabName, tabFont, Brushes.Black, tabBounds, tabFormat)
+        tabFont.Dispose()
+        tabFormat.Dispose()
 
     End Sub
 
@@ -1341,7 +1343,7 @@ Public Class frmTractionControl
         Try
             myData = grid(e.ColumnIndex, e.RowIndex).Value
         Catch
-            myData = EcuUnitsToPwm(engineData.tcDesiredArray.array(e.ColumnIndex, e.RowIndex))
+            myData = engineData.tcDesiredArray.array(e.ColumnIndex, e.RowIndex) / 10
         End Try
 
         Dim v As Single
@@ -1441,6 +1443,7 @@ Public Class frmTractionControl
                 Else
                     SmoothRow(selectedRowMin, selectedColMin, selectedColMax)
                     SmoothRow(selectedRowMax, selectedColMin, selectedColMax)
+                    updateValues()
                     If selectedRowMin + 1 < selectedRowMax Then
                         For i = selectedColMin To selectedColMax
                             SmoothCol(i, selectedRowMin, selectedRowMax)
@@ -1872,7 +1875,7 @@ Public Class frmTractionControl
             Case TC_DESIRED_TYPE_ANALOG_7
                 v = VoltsToEcuUnits(realTimeData.userAnalog(6).cal, 5)
             Case TC_DESIRED_TYPE_ANALOG_8
-                v = VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 5)
+                v = VoltsToEcuUnits(realTimeData.userAnalog(7).cal, 22)
             Case TC_DESIRED_TYPE_DRIVEN_WHEEL
                 v = realTimeData.tcDrivenWheelSpeed(2) * 10
             Case TC_DESIRED_TYPE_NON_DRIVEN_WHEEL
