@@ -524,7 +524,7 @@ Public Class frmTriggerDiagnostics
                         w.Write(myUShort)
                     Next
                     ' Write the string
-                    w.Write(infoText)
+                    w.Write(If(infoText, ""))
                     w.Close()
                     frmMain.myMsgBox("Done!", myMsgBoxType.Ok)
                 End Using
@@ -748,7 +748,7 @@ Public Class frmTriggerDiagnostics
                 ' Write the file
                 Using w = New System.IO.StreamWriter(myFile)
                     w.WriteLine("Time (sec),Trigger (crank),Sync (cam)")
-                    For i = 0 To UBound(graphData.yRaw) - 1
+                    For i = 0 To UBound(graphData.yRaw)
                         ' Converts to seconds from deltaTime in ms, so sample 2000 at 0.5 ms is
                         ' 1.0000 s.
                         myTime = i * deltaTime / 1000
@@ -786,6 +786,12 @@ Public Class frmTriggerDiagnostics
             graphData.indexMin = graphData.cursorBIndex + deltaIndex
             graphData.indexMax = graphData.cursorAIndex - deltaIndex
         End If
+        If graphData.indexMin < LBound(graphData.xData) Then
+            graphData.indexMin = LBound(graphData.xData)
+        End If
+        If graphData.indexMax > UBound(graphData.xData) Then
+            graphData.indexMax = UBound(graphData.xData)
+        End If
         reDrawGraph()
     End Sub
     Private Sub unZoomButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -815,6 +821,10 @@ Public Class frmTriggerDiagnostics
     ''' frmMain.Timer1 is paused for the whole capture and re-enabled on both outcomes.
     ''' </summary>
     Private Sub GetData()
+        ' A capture is already waiting on Timer3
+        If Timer3.Enabled Then
+            Exit Sub
+        End If
         ' update the form
         frmMain.Timer1.Enabled = False
         armedFlag = False
