@@ -365,6 +365,7 @@ Public Class frmUser
             channelGrid(selectedColMin, 0).Value = setText(0).Text
             channelGrid(selectedColMax, 0).Value = setText(1).Text
             SmoothChannel(selectedColMin, selectedColMax)
+            frmEthernet.WriteUserArrays(CByte(myIndex))
             ' Reloads the grid from channelArray so the cells show the stored, clamped words
             ' instead of the typed text.
             loadData()
