@@ -262,6 +262,7 @@ Partial Public Class frmMain
         g = Graphics.FromImage(winImage)
 
         g.CopyFromScreen(myRectangle.Top, myRectangle.Left, 0, 0, myRectangle.Size, CopyPixelOperation.SourceCopy)
+        g.Dispose()
 
         My.Computer.Clipboard.SetImage(winImage)
 
