@@ -23,7 +23,7 @@ Public Class MyComboBox
     ''' </summary>
     Protected Overrides Sub OnMouseWheel(ByVal e As System.Windows.Forms.MouseEventArgs)
         If (_dropDownFlag = False) Then
-            _onMouseWheel = True
+            _onMouseWheel = (e.Delta > 0 AndAlso SelectedIndex > 0) OrElse (e.Delta < 0 AndAlso SelectedIndex < Items.Count - 1)
             _selectedIndex = SelectedIndex
         Else
             _onMouseWheel = False
