@@ -144,7 +144,7 @@ Partial Public Class frmMain
                 x1 = bReader.ReadByte()             'one byte unused originally fuelenable, now ignitionEnable
                 engineData.tpsSensorMaxVolts = bReader.ReadUInt16
                 engineData.tpsSensorMinVolts = bReader.ReadUInt16
-                engineData.triggerReferenceAngle = bReader.ReadUInt16
+                engineData.triggerReferenceAngle = bReader.ReadInt16
                 engineData.minOpenTime = bReader.ReadUInt16
                 engineData.peakCurrent = bReader.ReadUInt16
                 engineData.holdCurrent = bReader.ReadUInt16

@@ -133,7 +133,7 @@ Partial Public Class frmMain
                 sync = bReader.ReadByte
                 engineData.tpsSensorMaxVolts = bReader.ReadUInt16
                 engineData.tpsSensorMinVolts = bReader.ReadUInt16
-                engineData.triggerReferenceAngle = bReader.ReadUInt16
+                engineData.triggerReferenceAngle = bReader.ReadInt16
                 engineData.minOpenTime = bReader.ReadUInt16
                 engineData.peakCurrent = bReader.ReadUInt16
                 engineData.holdCurrent = bReader.ReadUInt16
