@@ -18,6 +18,13 @@ Public Class DataLogTests
         End Using
     End Sub
 
+    ' Paints the plot as its window would be painted.
+    Private Sub Draw(ByVal plot As frmPlot)
+        Using bmp As New Bitmap(plot.Width, plot.Height)
+            plot.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ReadingALogGivesNamesPointsMinAndMax()
         Assert.True(ReadDataFile(logFile))
@@ -45,9 +52,7 @@ Public Class DataLogTests
         Dim f = currentFileIndex - 1
         For plotType = PLOT_TYPE_SINGLE To PLOT_TYPE_OVERLAY
             Dim n = ShowFigure(MakeFigure(plotType, {f, f}, {1, 2}))
-            Using bmp As New Bitmap(myPlot(n).Width, myPlot(n).Height)
-                myPlot(n).DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
-            End Using
+            Draw(myPlot(n))
             Dim fig = myPlot(n).figure
             If plotType = PLOT_TYPE_CROSS Then
                 ' the first channel is x for the other one
@@ -68,6 +73,34 @@ Public Class DataLogTests
             End If
             myPlot(n).Close()
         Next
+    End Sub
+
+    <Fact>
+    Public Sub ZoomPreviousGoesBackToTheZoomBeforeTheLastOne()
+        Assert.True(ReadDataFile(logFile))
+        Dim n = ShowFigure(MakeFigure(PLOT_TYPE_SINGLE, {currentFileIndex - 1}, {1}))
+        Dim plot = myPlot(n)
+        Draw(plot)
+        plot.menuZoomIn.PerformClick()
+        Draw(plot)
+        Dim zoomed = {plot.figure.Axis(0).lines(0).xStartIndex, plot.figure.Axis(0).lines(0).xEndIndex}
+        Assert.NotEqual({0L, 199L}, zoomed)
+        plot.menuZoomIn.PerformClick()
+        Draw(plot)
+        plot.menuZoomOutPrevious.PerformClick()
+        Assert.Equal(zoomed, {plot.figure.Axis(0).lines(0).xStartIndex, plot.figure.Axis(0).lines(0).xEndIndex})
+        plot.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ALevelLineBelowZeroGetsAnAxisThatRunsUpward()
+        Dim level = Path.Combine(Path.GetTempPath(), "calsaVexLevel.csv")
+        File.WriteAllText(level, "Time (sec),Trim (%)," & vbCrLf & "0.000,-5.0," & vbCrLf & "0.010,-5.0," & vbCrLf & "0.020,-5.0," & vbCrLf & vbCrLf)
+        Assert.True(ReadDataFile(level))
+        Dim n = ShowFigure(MakeFigure(PLOT_TYPE_SINGLE, {currentFileIndex - 1}, {1}))
+        Dim plot = myPlot(n)
+        Assert.True(plot.figure.Axis(0).yMin < -5.0F And plot.figure.Axis(0).yMax > -5.0F)
+        plot.Close()
     End Sub
 
 End Class

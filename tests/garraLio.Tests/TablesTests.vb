@@ -107,6 +107,25 @@ Public Class TablesTests
     End Sub
 
     <Fact>
+    Public Sub APasteThatStopsAtAFieldThatIsNoNumberWritesTheCellsBeforeItAndUndoesAsOne()
+        Assert.True(ecu.Connect())
+        Dim before = CType(arrayData.fuel.raw.Clone(), UShort(,))
+        main.frmFuelGrid.SetupWindow()
+        main.frmFuelGrid.Grid.ClearSelection()
+        main.frmFuelGrid.Grid.Item(2, 3).Selected = True
+        Clipboard.SetText("2.5" & vbTab & "3.5" & vbTab & "x")
+        main.frmFuelGrid.menuItemPaste.PerformClick()
+        Array.Clear(arrayData.fuel.raw, 0, arrayData.fuel.raw.Length)
+        Assert.True(frmEthernet.ReadFuelArray())
+        Assert.Equal(FuelTimeToEcuUnits(2.5F), arrayData.fuel.raw(2, 3))
+        Assert.Equal(FuelTimeToEcuUnits(3.5F), arrayData.fuel.raw(3, 3))
+        main.frmFuelGrid.menuUndo.PerformClick()
+        Array.Clear(arrayData.fuel.raw, 0, arrayData.fuel.raw.Length)
+        Assert.True(frmEthernet.ReadFuelArray())
+        Assert.Equal(before, arrayData.fuel.raw)
+    End Sub
+
+    <Fact>
     Public Sub EnterOnAnEditedCellWritesItAndKeepsTheCell()
         Assert.True(ecu.Connect())
         main.frmIgnitionGrid.SetupWindow()
