@@ -59,6 +59,28 @@ Public Class TuningWindowsTests
         frmGlobal.engineData.comp(0).tempArray(7) = 0
         Assert.True(frmEthernet.ReadCompA(0))
         Assert.Equal(frmGlobal.TemperatureToEcuUnits(180), frmGlobal.engineData.comp(0).tempArray(7))
+        ' text that is no number keeps the breakpoint the cell had
+        tempGrid.BeginEdit(True)
+        tempGrid.EditingControl.Text = "x"
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tempGrid, {Keys.Enter})
+        Assert.True(frmEthernet.ReadCompA(0))
+        Assert.Equal(frmGlobal.TemperatureToEcuUnits(180), frmGlobal.engineData.comp(0).tempArray(7))
+        window.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub AnRpmLimitTypedPastWhatTheUnitHoldsIsWrittenAsTheHighestItHolds()
+        Assert.True(ecu.Connect())
+        Dim before = frmGlobal.engineData.lambdaMaxRpm
+        Dim window As New frmLambda()
+        window.SetupWindow()
+        Dim box As MyTextBox = GetType(frmLambda).GetField("myText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(window)(frmGlobal.LAMBDA_MAX_RPM)
+        box.Text = "33000"
+        GetType(MyTextBox).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+        Assert.True(ecu.Connect())
+        Assert.Equal(Short.MaxValue, frmGlobal.engineData.lambdaMaxRpm)
+        frmGlobal.engineData.lambdaMaxRpm = before
+        frmEthernet.WriteLambda()
         window.Dispose()
     End Sub
 
