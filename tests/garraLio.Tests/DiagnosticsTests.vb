@@ -125,9 +125,12 @@ Public Class DiagnosticsTests
             test.Show()
             Click(test, "Find ECU")
             Assert.StartsWith("Online", All(test).OfType(Of TextBox)().Single().Text)
+            Dim injectors = All(test).OfType(Of MyFrameBox)().First(Function(x) x.Text = "Injector ")
+            ' Before a profile is saved the check has no limits to read, and reports no data.
+            test.setupCheckBox.Checked = False
+            Assert.Equal(Color.Fuchsia, Click(injectors, "#1").BackColor)
             ' With Setup ticked the injector's trace is saved as a profile (inj0_0); the check reads
             ' limits from inj0, here the same trace as both minimum and maximum.
-            Dim injectors = All(test).OfType(Of MyFrameBox)().First(Function(x) x.Text = "Injector ")
             test.setupCheckBox.Checked = True
             Click(injectors, "#1")
             File.WriteAllLines("inj0", File.ReadAllLines("inj0_0").SelectMany(Function(l) {l, l}))
