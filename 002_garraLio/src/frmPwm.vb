@@ -1071,7 +1071,7 @@ Public Class frmPwm
 
         Dim flag As Boolean
         Dim rows As Integer
-        Dim me_yType As Byte
+        Dim me_xType As Byte
         Dim pwm As Single
         Dim cellColor As Color
 
@@ -1089,12 +1089,12 @@ Public Class frmPwm
             pwm = ecuDataToDisplayValue(engineData.pwm(myIndex).xArray(e.RowIndex), engineData.pwm(myIndex).xType)
         End Try
 
-        me_yType = engineData.pwm(myIndex).xType
+        me_xType = engineData.pwm(myIndex).xType
 
         ' Each row is checked against its own neighbours, without the override.
         For rows = selectedRowMin To selectedRowMax
             adjustPwmXYArray(pwm, rows, True)
-            xGrid(0, rows).Value = decodeEcuData(engineData.pwm(myIndex).xArray(rows), me_yType)
+            xGrid(0, rows).Value = decodeEcuData(engineData.pwm(myIndex).xArray(rows), me_xType)
         Next
 
         flag = WritePwm(myIndex)
