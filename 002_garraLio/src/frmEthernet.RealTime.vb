@@ -143,7 +143,7 @@ Partial Module frmEthernet
         ' 92,93   not defined
         '94, 95 (temp)
         frmGlobal.realTimeData.systemTemperature.raw = CSng(((receiveBytes(94) * 256.0 + receiveBytes(95)) / 64))
-        decodeOtherStuff()
+        CalSystemData()
         '96
         frmGlobal.realTimeData.digitalInput(0) = receiveBytes(96)
         '97
@@ -395,7 +395,7 @@ Partial Module frmEthernet
     ''' Derives cal values from raw readings for bus voltage and system temperature. For bus
     ''' voltage, raw 1023 gives 5.0 and raw 512 gives about 2.50.
     ''' </summary>
-    Sub decodeOtherStuff()
+    Sub CalSystemData()
         'This calibrates some data that is not calibrated by EcuUnitsToAfr
         '66-67 should be 166/256 
 
