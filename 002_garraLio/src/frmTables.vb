@@ -134,7 +134,7 @@ Public Class frmTables
                 GridLabel(x).Text = "Load Index"
                 GridLabel(x).Font = New Font("Arial", fontSize8, FontStyle.Regular)
                 ' first set grid to either load or pressure
-                If EngineData.loadType = 0 Then
+                If EngineData.loadType = LOAD_TYPE_MAP Then
                     If EngineData.systemPressureType = 0 Then
                         Grid(x).MyTypeFlag = 4 'psig
                     Else
@@ -508,7 +508,7 @@ Public Class frmTables
         Dim gridMyItem As MyOtherDataGridView
         If index = 0 Then
             type = Grid(0).MyTypeFlag
-            If EngineData.loadType = 0 Then
+            If EngineData.loadType = LOAD_TYPE_MAP Then
                 If EngineData.systemPressureType = 0 Then
                     Grid(0).MyTypeFlag = 4 'psis  good
                 Else
@@ -526,7 +526,7 @@ Public Class frmTables
         gridMyItem = Grid(index)
         For free_X = 0 To gridMyItem.ColumnCount - 1
             If index = 0 Then
-                If EngineData.loadType = 0 Then
+                If EngineData.loadType = LOAD_TYPE_MAP Then
                     ' Pressure is shown with two decimals and percent with one. Values are
                     ' converted from ECU units on every load.
                     gridMyItem.Item(free_X, 0).Value = EcuUnitsToPressure(arrayData.loadArray(free_X)).ToString("F2")
@@ -558,7 +558,7 @@ Public Class frmTables
         index = senderGrid.Tag
         Select Case index
             Case 0
-                If EngineData.loadType = 0 Then
+                If EngineData.loadType = LOAD_TYPE_MAP Then
                     cellOldValue = EcuUnitsToPressure(arrayData.loadArray(e.ColumnIndex))
                 Else
                     cellOldValue = EcuUnitsToPercent(arrayData.loadArray(e.ColumnIndex))
@@ -785,7 +785,7 @@ Public Class frmTables
             End Select
         Else
             frmMain.myMsgBox("Values must be increasing", myMsgBoxType.Ok)
-            If EngineData.loadType = 0 Then
+            If EngineData.loadType = LOAD_TYPE_MAP Then
                 Grid(index).Item(col, 0).Value = EcuUnitsToPressure(arrayData.loadArray(col))
             Else
                 Grid(index).Item(col, 0).Value = EcuUnitsToPercent(arrayData.loadArray(col))
@@ -807,7 +807,7 @@ Public Class frmTables
             loadIndex = UBound(arrayData.loadArray)
             rpmIndex = UBound(arrayData.rpmArray)
         End If
-        If EngineData.loadType = 0 Then
+        If EngineData.loadType = LOAD_TYPE_MAP Then
             frameText(3).myValue = EcuUnitsToPressure(arrayData.loadArray(loadIndex))
             frameText(2).myValue = EcuUnitsToPressure(arrayData.loadArray(0))
         Else
@@ -816,7 +816,7 @@ Public Class frmTables
         End If
         For x = 2 To 3
             tb = frameText(x)
-            If EngineData.loadType = 0 Then
+            If EngineData.loadType = LOAD_TYPE_MAP Then
                 tb.myFormat = "F1"
                 ' The Max load box is limited to the same range that AdjustLoad clamps to: 400 for
                 ' pressure, 100 for percent.
