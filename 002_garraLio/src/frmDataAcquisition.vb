@@ -863,71 +863,68 @@ Public Class frmDataAcquisition
                         End If
                         If (writeFileFlag = True) Then
                             Try
-                            Using sw As New StreamWriter(fileName)
-                                startPage = frmGlobal.dataAcquisitionFileStart(List.SelectedIndices.Item(cnt))
-                                endPage = frmGlobal.dataAcquisitionFileEnd(List.SelectedIndices.Item(cnt))
-                                multFlag = True
-                                ' Timer1 stays off and the wait cursor stays on until all selected
-                                ' files are done.
-                                frmMain.Timer1.Enabled = False
-                                frmMain.Cursor = Cursors.WaitCursor
-                                page = startPage
-                                ' Cleared for every file, so Cancel ends only the file being read.
-                                ' The remaining selected files are still downloaded.
-                                cancelFlag = False
-                                continueFlag = False
-                                errorCount = 0S
+                                Using sw As New StreamWriter(fileName)
+                                    startPage = frmGlobal.dataAcquisitionFileStart(List.SelectedIndices.Item(cnt))
+                                    endPage = frmGlobal.dataAcquisitionFileEnd(List.SelectedIndices.Item(cnt))
+                                    multFlag = True
+                                    ' Timer1 stays off and the wait cursor stays on until all selected
+                                    ' files are done.
+                                    frmMain.Timer1.Enabled = False
+                                    frmMain.Cursor = Cursors.WaitCursor
+                                    page = startPage
+                                    ' Cleared for every file, so Cancel ends only the file being read.
+                                    ' The remaining selected files are still downloaded.
+                                    cancelFlag = False
+                                    continueFlag = False
+                                    errorCount = 0S
 
-                                Label3.Visible = True
-                                ' SetupEnable(False) shows MyCancelButton. DoEvents here and in
-                                ' the loop lets it paint and lets clicks be handled between pages.
-                                SetupEnable(False)
-                                Application.DoEvents()
-                                While (continueFlag = False) And (cancelFlag = False)
-                                    If errorCount > 0 Then
-                                        Label3.Text = "  Reading Page " & page.ToString("F0") & " attempt " & CType(errorCount + 1, String)
-                                    Else
-                                        Label3.Text = "  Reading Page " & page.ToString("F0")
-                                    End If
-
-                                    ' The low byte of errorCount goes with the request as the
-                                    ' attempt number, 0 on the first try.
-                                    If (frmEthernet.ReadDataAcqPage(page, frmGlobal.LowByteUI(errorCount)) = True) Then   'reads from sdcard to Vadapter
-                                        ' multFlag is True only for the first page of each file,
-                                        ' so only that page is decoded as the header.
-                                        errorFlag = DecodePage(multFlag, sw)
-                                        ' A missing header ends this file.
-                                        If errorFlag Then
-                                            continueFlag = True
-                                        End If
-                                        multFlag = False
-                                        page += CType(1, UInt16)
-                                        errorCount = 0S
-                                        ' The page range is inclusive: a file of pages 100-250
-                                        ' ends after page 250 is decoded.
-                                        If (page = endPage + 1) Then
-                                            continueFlag = True
-                                        End If
-                                    Else
-                                        Debug.Print("error Count " & errorCount.ToString & " page " & page.ToString())
-                                        errorCount += CType(1, UInt16)
-                                        ' A page is tried up to nine times (errorCount 0 to 8).
-                                        ' After that it is skipped, its data is lost, and
-                                        ' newFileFlag turns the final message into an error.
-                                        If (errorCount > 8) Then
-                                            page += CType(1, UInt16)
-                                            errorCount = 0
-                                            newFileFlag = True
-                                        End If
-                                    End If
+                                    Label3.Visible = True
+                                    ' SetupEnable(False) shows MyCancelButton. DoEvents here and in
+                                    ' the loop lets it paint and lets clicks be handled between pages.
+                                    SetupEnable(False)
                                     Application.DoEvents()
-                                End While
-                                sw.Close()
-                            End Using
-                            Catch ex As IOException
-                                newFileFlag = True
-                                frmMain.myMsgBox("File " & fileName & " could not be written!", myMsgBoxType.Critical)
-                            Catch ex As UnauthorizedAccessException
+                                    While (continueFlag = False) And (cancelFlag = False)
+                                        If errorCount > 0 Then
+                                            Label3.Text = "  Reading Page " & page.ToString("F0") & " attempt " & CType(errorCount + 1, String)
+                                        Else
+                                            Label3.Text = "  Reading Page " & page.ToString("F0")
+                                        End If
+
+                                        ' The low byte of errorCount goes with the request as the
+                                        ' attempt number, 0 on the first try.
+                                        If (frmEthernet.ReadDataAcqPage(page, frmGlobal.LowByteUI(errorCount)) = True) Then   'reads from sdcard to Vadapter
+                                            ' multFlag is True only for the first page of each file,
+                                            ' so only that page is decoded as the header.
+                                            errorFlag = DecodePage(multFlag, sw)
+                                            ' A missing header ends this file.
+                                            If errorFlag Then
+                                                continueFlag = True
+                                            End If
+                                            multFlag = False
+                                            page += CType(1, UInt16)
+                                            errorCount = 0S
+                                            ' The page range is inclusive: a file of pages 100-250
+                                            ' ends after page 250 is decoded.
+                                            If (page = endPage + 1) Then
+                                                continueFlag = True
+                                            End If
+                                        Else
+                                            Debug.Print("error Count " & errorCount.ToString & " page " & page.ToString())
+                                            errorCount += CType(1, UInt16)
+                                            ' A page is tried up to nine times (errorCount 0 to 8).
+                                            ' After that it is skipped, its data is lost, and
+                                            ' newFileFlag turns the final message into an error.
+                                            If (errorCount > 8) Then
+                                                page += CType(1, UInt16)
+                                                errorCount = 0
+                                                newFileFlag = True
+                                            End If
+                                        End If
+                                        Application.DoEvents()
+                                    End While
+                                    sw.Close()
+                                End Using
+                            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
                                 newFileFlag = True
                                 frmMain.myMsgBox("File " & fileName & " could not be written!", myMsgBoxType.Critical)
                             End Try
