@@ -108,11 +108,9 @@ Public Class frmReset
         Dim readCount As Boolean
         Dim errorCount As UShort
         Dim errorFlag As Boolean
-        Dim button3WasEnabled As Boolean
 
         ' The cancel request is cleared so a Cancel from an earlier run does not stop this one.
         cancelFlag = False
-        button3WasEnabled = Button3.Enabled
         Button3.Enabled = False
         Button4.Visible = True
         fileName = iniDirectory & "dataAcqDump.txt"
@@ -196,7 +194,7 @@ Public Class frmReset
         End Using
         frmMain.Cursor = Cursors.Default
         Button4.Visible = False
-        Button3.Enabled = button3WasEnabled
+        Button3.Enabled = passwordValidFlag
         If errorFlag Then
             tempStr = "Data Acquisition Dump - Error!" & vbCrLf & "File: " & fileName
             dumpLabel.Text = tempStr
