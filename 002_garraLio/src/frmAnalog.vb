@@ -623,13 +623,13 @@ Public Class frmAnalog
                 defaultValue = 0
 
             Case ANALOG_INPUT_TYPE_FUEL
-                defaultValue = PercentToEcuUnits(engineData.analogInputArray(index, e.ColumnIndex))
+                defaultValue = EcuUnitsToPercent(engineData.analogInputArray(index, e.ColumnIndex))
 
             Case ANALOG_INPUT_TYPE_IGNITION
-                defaultValue = AngleToEcuUnits(engineData.analogInputArray(index, e.ColumnIndex))
+                defaultValue = EcuUnitsToAngle(engineData.analogInputArray(index, e.ColumnIndex))
 
             Case ANALOG_INPUT_TYPE_WB_SENSOR
-                defaultValue = LambdaToEcuUnits(engineData.analogInputArray(index, e.ColumnIndex))
+                defaultValue = EcuUnitsToLambda(engineData.analogInputArray(index, e.ColumnIndex))
         End Select
 
         Dim temp As MyOtherDataGridView = Grid(index)

@@ -69,6 +69,27 @@ Public Class TuningWindowsTests
     End Sub
 
     <Fact>
+    Public Sub AnAnalogInputCellLeftEmptyKeepsTheValueItHad()
+        Assert.True(ecu.Connect())
+        Dim window = garraLio.My.MyProject.Forms.frmAnalog
+        Dim before = frmGlobal.engineData.analogInputType(0)
+        frmGlobal.engineData.analogInputType(0) = ANALOG_INPUT_TYPE_FUEL
+        frmGlobal.engineData.analogInputArray(0, 4) = PercentToEcuUnits(100)
+        window.SetupWindow()
+        Dim g As DataGridView = GetType(frmAnalog).GetField("Grid", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(window)(0)
+        g.Focus()
+        g.CurrentCell = g.Item(4, 0)
+        g.BeginEdit(True)
+        g.EditingControl.Text = ""
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})
+        Assert.Equal(CInt(PercentToEcuUnits(100)), CInt(frmGlobal.engineData.analogInputArray(0, 4)))
+        Assert.Equal("100.0", g.Item(4, 0).Value)
+        frmGlobal.engineData.analogInputType(0) = before
+        frmEthernet.WriteAnalogArrays()
+        window.Close()
+    End Sub
+
+    <Fact>
     Public Sub AnRpmLimitTypedPastWhatTheUnitHoldsIsWrittenAsTheHighestItHolds()
         Assert.True(ecu.Connect())
         Dim before = frmGlobal.engineData.lambdaMaxRpm
