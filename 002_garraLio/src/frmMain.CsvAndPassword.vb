@@ -372,6 +372,8 @@ Partial Public Class frmMain
         Dim checkValue As Integer
         Dim d As Integer
         Dim maxValue As Single
+        ' The injector time range set for a fuel file is put back when the file is refused.
+        Dim oldOpenTimeRangeType As Byte = frmGlobal.engineData.openTimeRangeType
 
         checkValue = 0
         If fileOk Then
@@ -553,6 +555,9 @@ Partial Public Class frmMain
                         ' don't do anything
 
                 End Select
+                If checkValue <> 0 Then
+                    frmGlobal.engineData.openTimeRangeType = oldOpenTimeRangeType
+                End If
             Else
                 myMsgBox("File format Error!", myMsgBoxType.critical)
                 fileOk = False

@@ -247,6 +247,16 @@ Public Class TablesTests
         main.ImportDataFromCsvFile(csv, 2)
         Assert.Contains("File Error!", messages)
         Assert.Equal(saved, arrayData.ignition.raw)
+        ' a fuel file refused for its rpm order leaves the injector time range the table is read on
+        engineData.openTimeRangeType = 0
+        main.ExportDataToCsvFile(csv, 1)
+        Dim lines = File.ReadAllLines(csv)
+        lines(2) = lines(2).Replace(", " & arrayData.rpmArray(1) & ",", ", 9999,")
+        lines(3) = lines(3).Substring(0, lines(3).LastIndexOf(",")) & ", 10.00"
+        File.WriteAllLines(csv, lines)
+        main.ImportDataFromCsvFile(csv, 1)
+        Assert.Contains("Rpm values must be increasing!", messages)
+        Assert.Equal(0, CInt(engineData.openTimeRangeType))
     End Sub
 
     <Fact>
