@@ -145,7 +145,7 @@ Public Class TablesTests
         Assert.Equal("21.5", grid.Item(6, 7).Value)
     End Sub
 
-    Private Shared Sub Press(ByVal grid As DataGridView, ByVal key As Keys)
+    Friend Shared Sub Press(ByVal grid As DataGridView, ByVal key As Keys)
         GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {key})
     End Sub
 

@@ -53,7 +53,7 @@ Public Class TuningWindowsTests
         tempGrid.CurrentCell = tempGrid.Item(7, 0)
         tempGrid.BeginEdit(True)
         tempGrid.EditingControl.Text = "180"
-        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tempGrid, {Keys.Enter})
+        TablesTests.Press(tempGrid, Keys.Enter)
         Assert.False(tempGrid.IsCurrentCellInEditMode)
         Assert.Same(tempGrid.Item(7, 0), tempGrid.CurrentCell)
         frmGlobal.engineData.comp(0).tempArray(7) = 0
@@ -62,7 +62,7 @@ Public Class TuningWindowsTests
         ' text that is no number keeps the breakpoint the cell had
         tempGrid.BeginEdit(True)
         tempGrid.EditingControl.Text = "x"
-        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tempGrid, {Keys.Enter})
+        TablesTests.Press(tempGrid, Keys.Enter)
         Assert.True(frmEthernet.ReadCompA(0))
         Assert.Equal(frmGlobal.TemperatureToEcuUnits(180), frmGlobal.engineData.comp(0).tempArray(7))
         window.Dispose()
@@ -81,7 +81,7 @@ Public Class TuningWindowsTests
         g.CurrentCell = g.Item(4, 0)
         g.BeginEdit(True)
         g.EditingControl.Text = ""
-        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(g, {Keys.Enter})
+        TablesTests.Press(g, Keys.Enter)
         Assert.Equal(CInt(PercentToEcuUnits(100)), CInt(frmGlobal.engineData.analogInputArray(0, 4)))
         Assert.Equal("100.0", g.Item(4, 0).Value)
         frmGlobal.engineData.analogInputType(0) = before
